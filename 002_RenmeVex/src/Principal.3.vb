@@ -234,11 +234,11 @@ Partial Public Class Principal
         Try
             ' Assigning a Path to a folder that does not exist throws. The catch creates the
             ' listening and pgcSplitter folders, and if that also fails the application ends.
-            FSWSplit.Path = My.Settings.RutaEscucha
-            FSW.Path = PathAplicacion & "pgcSplitter\"
+            FSWSplit.Path = My.Settings.RutaEscucha.Replace("\", Path.DirectorySeparatorChar)
+            FSW.Path = (PathAplicacion & "pgcSplitter\").Replace("\", Path.DirectorySeparatorChar)
             ' ruta donde se mueve el original para converir
             ' la ruta donde preguntar el nombre no se carga, por lo que hay que tenerla en cuenta.
-            FSWGetstrokes.Path = PathAplicacion
+            FSWGetstrokes.Path = PathAplicacion.Replace("\", Path.DirectorySeparatorChar)
         Catch
             Try
 

@@ -92,7 +92,7 @@ Partial Public Class Principal
     ''' ReadOnly keeps each lock object's identity fixed. If a lock field were reassigned, two
     ''' threads could hold different locks over the same data.
     ''' </summary>
-    ReadOnly Bloqueo As New Object
+    Shared ReadOnly Bloqueo As New Object
     ReadOnly BloqueoSplitter As New Object
     ReadOnly BloqueoPDF As New Object
     ReadOnly STF2conversion As New Object
