@@ -335,14 +335,15 @@ Partial Public Class Principal
                 'Si existe la carpeta
                 If My.Settings.ap701c = 1 And System.IO.File.Exists(PathAplicacion & "ap701c\getstrokes.exe") Then
                     Dim proceso = System.Windows.Forms.Application.StartupPath & "\"
-                    Proc.StartInfo.FileName = (proceso & "ap701c\getstrokes.exe")
-                    Proc.StartInfo.WorkingDirectory = proceso & "ap701c\"
+                    Proc.StartInfo.FileName = (proceso & "ap701c\getstrokes.exe").Replace("\", Path.DirectorySeparatorChar)
+                    Proc.StartInfo.WorkingDirectory = (proceso & "ap701c\").Replace("\", Path.DirectorySeparatorChar)
                 End If
 
 
                 Dim Comillas As Char = Chr(34)
-                ' The argument is the listening path preceded by a double-quote character.
-                Proc.StartInfo.Arguments = Chr(34) & txtRutaEscucha.Text & ""
+                ' The argument is the listening path in double quotes; "\" before the closing quote
+                ' keeps the path's final backslash.
+                Proc.StartInfo.Arguments = Chr(34) & txtRutaEscucha.Text & "\" & Chr(34)
                 ' A non-empty VisorTrazos replaces the path argument entirely with "noborrar".
                 If Not String.Compare(My.Settings.VisorTrazos, String.Empty) = 0 Then
                     Proc.StartInfo.Arguments = "noborrar"
@@ -510,7 +511,7 @@ Partial Public Class Principal
         ' The log can be locked by the process writing it. The read failure is swallowed, and the
         ' label keeps its previous text.
         Try
-            Dim lineas As String() = IO.File.ReadAllLines(PathAplicacion & "\getstrokes.log")
+            Dim lineas As String() = IO.File.ReadAllLines(PathAplicacion & "\GetStrokes.log")
 
             For Each linea In lineas
 

@@ -1200,7 +1200,7 @@ Partial Class Principal
         'FSWGetstrokes
         '
         Me.FSWGetstrokes.EnableRaisingEvents = True
-        Me.FSWGetstrokes.Filter = "getstrokes.log"
+        Me.FSWGetstrokes.Filter = "GetStrokes.log"
         Me.FSWGetstrokes.NotifyFilter = System.IO.NotifyFilters.LastWrite
         Me.FSWGetstrokes.SynchronizingObject = Me
         '

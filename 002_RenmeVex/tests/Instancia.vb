@@ -46,11 +46,13 @@ Public Class Instancia
         Dim inicio As New ProcessStartInfo("mono", "RenmeVex.exe")
         inicio.WorkingDirectory = Carpeta
         inicio.UseShellExecute = False
+        inicio.RedirectStandardInput = True
         inicio.EnvironmentVariables("MONO_IOMAP") = "all"
         inicio.EnvironmentVariables("HOME") = Ruta("home")
         inicio.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
         inicio.EnvironmentVariables.Remove("XDG_DATA_HOME")
         proceso = Process.Start(inicio)
+        proceso.StandardInput.Close()
         Esperar(Function() Log().Contains("Fin Inicio"), "el inicio")
     End Sub
 
@@ -92,6 +94,8 @@ Public Class Instancia
             proceso.Kill()
             proceso.WaitForExit()
         End If
+        ' GetStrokes, arrancado por RenmeVex desde ap701c\, no se cierra con él al matarlo.
+        Process.Start("pkill", "-f " & Carpeta).WaitForExit()
         Try
             Directory.Delete(Carpeta, True)
         Catch ex As IOException
