@@ -230,11 +230,11 @@ Partial Public Class Principal
                         If ms.Length = 0 Then
                             EscribirLogFicheros("FSWSplit_Created", " Conversión a PGC No strokes en el fichero stf file")
                         Else
-                            Dim fs2 As New System.IO.FileStream(ImageFile.FullName.ToUpper().Replace(".STF2", "converted.pgc"), IO.FileMode.Create)
+                            Dim fs2 As New System.IO.FileStream(ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"), IO.FileMode.Create)
                             'move to BOF to enable copy of the bytes from Start of the stream:
                             ms.Position = 0
                             ms.CopyTo(fs2)
-                            EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ImageFile.FullName.ToUpper().Replace(".STF2", "converted.pgc"))
+                            EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"))
                             'close the memorystream:
                             stf2.Close()
                             fs2.Close()

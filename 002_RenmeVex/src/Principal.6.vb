@@ -260,10 +260,10 @@ Partial Public Class Principal
                 ' With 2 files that gives 25, 50, 75 and 100.
                 sender.ReportProgress(iContador * 100 / (iTotal * 2))
                 cFichero = CStr(miCola.Dequeue())
-                ' Retry entries carry the suffix .pgc.Reintento in the queue, while the file on
-                ' disk ends in .pgc.
-                If cFichero.EndsWith(".pgc.Reintento") Then
-                    cFichero = cFichero.Replace(".pgc.Reintento", ".pgc")
+                ' Retry entries carry the suffix .Reintento in the queue, which the file on disk
+                ' does not have.
+                If cFichero.EndsWith(".Reintento") Then
+                    cFichero = cFichero.Replace(".Reintento", "")
                     bReintento = True
                 End If
                 EscribirLogFicheros(cFichero, "ENVIANDO")
@@ -365,14 +365,17 @@ Partial Public Class Principal
                             oRequest.Timeout = 600000
                             oRequest.ReadWriteTimeout = 500000
                             oRequest.ContentLength = 0
+                            oResponse.Close()
                             oResponse = oRequest.GetResponse()
                         End If
                         ' The body is always decoded as Windows-1252, whatever charset the reply
-                        ' declares.
-                        oEncoding = System.Text.Encoding.GetEncoding(1252)
-                        oReader = New StreamReader(oResponse.GetResponseStream(), oEncoding)
-                        cRespuesta = oReader.ReadToEnd()
-                        oReader.Close()
+                        ' declares. It is read once, from the reply that asks nothing more.
+                        If Not bConfirmacion Then
+                            oEncoding = System.Text.Encoding.GetEncoding(1252)
+                            oReader = New StreamReader(oResponse.GetResponseStream(), oEncoding)
+                            cRespuesta = oReader.ReadToEnd()
+                            oReader.Close()
+                        End If
                     Loop While bConfirmacion
                     oResponse.Close()
                     ' A photo reply leaves the loop without recording this file.

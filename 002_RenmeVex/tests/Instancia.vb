@@ -10,6 +10,7 @@ Public Class Instancia
     Public Shared ReadOnly Salida As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "src", "bin", "Debug"))
     Public ReadOnly Carpeta As String = Path.Combine(Path.GetTempPath(), "renmevex-" & Guid.NewGuid().ToString("N"))
     Private proceso As Process
+    Private router As Process
 
     Public Sub New()
         Copiar(Salida, Carpeta)
@@ -56,6 +57,55 @@ Public Class Instancia
         Esperar(Function() Log().Contains("Fin Inicio"), "el inicio")
     End Sub
 
+    ''' <summary>
+    ''' Arranca el sustituto del router en un puerto libre, guardando en router\, y apunta a él
+    ''' URL y URLWacom.
+    ''' </summary>
+    Public Sub ArrancarRouter()
+        Dim libre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        libre.Start()
+        Dim puerto As Integer = CType(libre.LocalEndpoint, Net.IPEndPoint).Port
+        libre.Stop()
+        Dim inicio As New ProcessStartInfo("mono", Path.Combine(Salida, "..", "..", "..", "..", "stubs", "Router", "bin", "Debug", "Router.exe") & " " & puerto & " " & Ruta("router"))
+        inicio.UseShellExecute = False
+        inicio.RedirectStandardOutput = True
+        router = Process.Start(inicio)
+        If router.StandardOutput.ReadLine() Is Nothing Then Throw New InvalidOperationException("El router no arrancó")
+        Configurar("URL", "http://127.0.0.1:" & puerto & "/ash.aspx")
+        Configurar("URLWacom", "http://127.0.0.1:" & puerto & "/wacom.aspx")
+    End Sub
+
+    ''' <summary>Lo que el router anotó de cada cuerpo guardado (nombre, bytes, IDPUESTO).</summary>
+    Public Function Recibidos() As String()
+        Return Leer(Ruta("router", "recibidos.log")).Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    ''' <summary>Espera una ventana con ese título y le manda las órdenes de xdotool.</summary>
+    Public Shared Sub Responder(titulo As String, ParamArray ordenes() As String)
+        Dim ventana As String = ""
+        Esperar(Function()
+                    ventana = Xdotool("search --onlyvisible --name """ & titulo & """").Split(ChrW(10))(0)
+                    Return ventana <> ""
+                End Function, "la ventana " & titulo)
+        Xdotool("windowfocus " & ventana)
+        For Each orden As String In ordenes
+            Threading.Thread.Sleep(300)
+            Xdotool(orden)
+        Next
+    End Sub
+
+    Public Shared Function Xdotool(argumentos As String) As String
+        Dim inicio As New ProcessStartInfo("xdotool", argumentos)
+        inicio.UseShellExecute = False
+        inicio.RedirectStandardOutput = True
+        inicio.RedirectStandardError = True
+        Using p As Process = Process.Start(inicio)
+            Dim salida As String = p.StandardOutput.ReadToEnd().Trim()
+            p.WaitForExit()
+            Return salida
+        End Using
+    End Function
+
     Public Function Log() As String
         Return Leer(Ruta("RenmeVex.log"))
     End Function
@@ -94,8 +144,10 @@ Public Class Instancia
             proceso.Kill()
             proceso.WaitForExit()
         End If
+        If router IsNot Nothing AndAlso Not router.HasExited Then router.Kill()
         ' GetStrokes, arrancado por RenmeVex desde ap701c\, no se cierra con él al matarlo.
         Process.Start("pkill", "-f " & Carpeta).WaitForExit()
+        If Environment.GetEnvironmentVariable("CONSERVAR") = "1" Then Exit Sub
         Try
             Directory.Delete(Carpeta, True)
         Catch ex As IOException
