@@ -112,4 +112,49 @@ Partial Public Class Principal
         Return pendientes
     End Function
 
+    Private Sub butLimpiar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butLimpiar.Click, LimpiarToolStripMenuItem.Click
+        BorrarDT()
+    End Sub
+
+    Private Sub butReenviar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butReenviar.Click, ReenviarPendientesToolStripMenuItem.Click
+        ReenviarPgcsFallidos()
+    End Sub
+
+    Private Sub butBorrarEnviosPendientes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butBorrarEnviosPendientes.Click
+        For Each fichero As String In My.Computer.FileSystem.GetFiles(PathAplicacion & "pgcKO", FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.pgc", "*.twacom", "*.stf2cifrado"})
+            File.Delete(fichero)
+        Next
+        BorrarToolStripStatusLabel1()
+    End Sub
+
+    ''' <summary>
+    ''' Cada opción de la pestaña de configuración se guarda al pulsarla, con todo lo escrito en
+    ''' la pestaña.
+    ''' </summary>
+    Private Sub Opcion_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioAdobe.Click, RadioDirecto.Click, RadioPs2Write.Click, RadioWinPr2.Click, chkCertificado.Click, chkConfiguracion.Click, chkFirmaWacom.Click, chkImprimir.Click, chkIniciarMinimizado.Click, chkMultiinstancia.Click, chkPenStrokes.Click, chkap701c.Click
+        guardarconfig()
+    End Sub
+
+    ''' <summary>
+    ''' La pestaña Certificado lista los certificados de firma; la de Impresión abre la página del
+    ''' portal de impresión cuando no hay una impresión esperando.
+    ''' </summary>
+    Private Sub Pestañas_Selected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs) Handles Pestañas.Selected
+        If e.TabPage Is TabCertificado Then
+            obtenerCertificados()
+        ElseIf e.TabPage Is TabImpresion AndAlso My.Settings.URLImpresion.StartsWith("http") AndAlso Not esperandoImprimir Then
+            WebBrowser1.Navigate(My.Settings.URLImpresion & "?idpuesto=" & My.Settings.IDPuesto & "&metodoimpresion=" & My.Settings.MetodoImpresion)
+        End If
+    End Sub
+
+    Private Sub DocumentoCompletoFirmaWacom(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowserFirmaWacom.DocumentCompleted
+        SyncLock DocumentoCompletodeFirmaWacom
+            TimerWEBFirmaWacom.Stop()
+            contadorWEBFirmaWacom = 0
+            lblProgresoFirmaWacom.Visible = False
+            WebBrowserFirmaWacom.Visible = True
+            btnCerrarFirmaWacom.Visible = True
+        End SyncLock
+    End Sub
+
 End Class

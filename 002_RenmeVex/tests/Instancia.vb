@@ -52,9 +52,10 @@ Public Class Instancia
         inicio.EnvironmentVariables("HOME") = Ruta("home")
         inicio.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
         inicio.EnvironmentVariables.Remove("XDG_DATA_HOME")
+        Dim inicios As Integer = Log().Split(ChrW(10)).Count(Function(l) l.Contains("Fin Inicio"))
         proceso = Process.Start(inicio)
         proceso.StandardInput.Close()
-        Esperar(Function() Log().Contains("Fin Inicio"), "el inicio")
+        Esperar(Function() Log().Split(ChrW(10)).Count(Function(l) l.Contains("Fin Inicio")) > inicios, "el inicio")
     End Sub
 
     ''' <summary>
@@ -105,6 +106,57 @@ Public Class Instancia
             Return salida
         End Using
     End Function
+
+    ''' <summary>Pulsa el control visible cuyo texto casa con el patrón.</summary>
+    Public Shared Sub Pulsar(texto As String)
+        Dim control As String = ""
+        Esperar(Function()
+                    control = Xdotool("search --onlyvisible --name """ & texto & """").Split(ChrW(10))(0)
+                    Return control <> ""
+                End Function, "el control " & texto)
+        Xdotool("mousemove --window " & control & " 5 5 click 1")
+    End Sub
+
+    ''' <summary>Pulsa la pestaña i-ésima (la ventana sin gestor de ventanas está en 22,22).</summary>
+    Public Shared Sub Pestaña(indice As Integer)
+        Xdotool("mousemove " & (72 + 95 * indice) & " 30 click 1")
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(nombre As IntPtr) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XInternAtom(pantalla As IntPtr, nombre As String, soloSiExiste As Boolean) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XSendEvent(pantalla As IntPtr, ventana As IntPtr, propagar As Boolean, mascara As IntPtr, evento() As Long) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Shared Function XCloseDisplay(pantalla As IntPtr) As Integer
+    End Function
+
+    ''' <summary>Pide cerrar la ventana de ese título como lo haría su botón de cierre (WM_DELETE_WINDOW).</summary>
+    Public Shared Sub Cerrar(titulo As String)
+        Dim ventana As Long = CLng(Xdotool("search --onlyvisible --name """ & titulo & """").Split(ChrW(10))(0))
+        Dim pantalla As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim evento(23) As Long
+        evento(0) = 33
+        evento(2) = 1
+        evento(3) = pantalla.ToInt64()
+        evento(4) = ventana
+        evento(5) = XInternAtom(pantalla, "WM_PROTOCOLS", False).ToInt64()
+        evento(6) = 32
+        evento(7) = XInternAtom(pantalla, "WM_DELETE_WINDOW", False).ToInt64()
+        XSendEvent(pantalla, New IntPtr(ventana), False, IntPtr.Zero, evento)
+        XCloseDisplay(pantalla)
+    End Sub
+
+    ''' <summary>Cierra RenmeVex (matándolo) para poder arrancarlo otra vez.</summary>
+    Public Sub Parar()
+        proceso.Kill()
+        proceso.WaitForExit()
+    End Sub
 
     Public Function Log() As String
         Return Leer(Ruta("RenmeVex.log"))
