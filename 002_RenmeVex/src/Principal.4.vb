@@ -148,7 +148,7 @@ Partial Public Class Principal
 
             If String.Compare(ImageFile.Extension.ToLower(), ".wacom") = 0 Then
                 EscribirLogFicheros("FICHERO WACOM DETECTADO", e.FullPath)
-                Dim nuevoNombreOrigen As String = e.FullPath.ToLower().Replace(".wacom", Date.Now.Ticks & ".wacom")
+                Dim nuevoNombreOrigen As String = Path.Combine(ImageFile.DirectoryName, ImageFile.Name.ToLower().Replace(".wacom", Date.Now.Ticks & ".wacom"))
                 System.IO.File.Move(e.FullPath.ToString(), nuevoNombreOrigen)
 
                 ActualizarFormularioEnviando(nuevoNombreOrigen)

@@ -474,6 +474,8 @@ Partial Public Class Principal
 
             EscribirLogFicheros("Imprimir", comandoImprimir)
             Try
+                proceso.StartInfo.FileName = proceso.StartInfo.FileName.Replace("\", Path.DirectorySeparatorChar)
+                proceso.StartInfo.WorkingDirectory = proceso.StartInfo.WorkingDirectory.Replace("\", Path.DirectorySeparatorChar)
                 proceso.StartInfo.Arguments = comandoImprimir
                 proceso.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
                 proceso.StartInfo.CreateNoWindow = True

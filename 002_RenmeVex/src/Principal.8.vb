@@ -383,7 +383,7 @@ Partial Public Class Principal
 
             Dim fichero As New FileInfo(FD.FileName)
             Try
-                Me.txtRutaAdobe.Text = FD.FileName.ToLower
+                Me.txtRutaAdobe.Text = FD.FileName
             Catch ex As Exception
             End Try
         End If
@@ -427,7 +427,7 @@ Partial Public Class Principal
 
                     Try
 
-                        My.Settings.VisorTrazos = FD.FileName.ToLower
+                        My.Settings.VisorTrazos = FD.FileName
 
                         My.Settings.Save()
 

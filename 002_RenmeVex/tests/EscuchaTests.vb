@@ -33,7 +33,7 @@ Public Class EscuchaTests
     Public Sub UnPgcQueLlegaSePartePorPaginasYSeEncola()
         Using renmevex As New Instancia()
             renmevex.Arrancar()
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_llegado.pgc"), PgcDosPaginas)
+            renmevex.Soltar("20261215120000_llegado.pgc", PgcDosPaginas)
             ComprobarPartidoYPendiente(renmevex, "20261215120000_llegado.pgc")
         End Using
     End Sub
@@ -41,7 +41,7 @@ Public Class EscuchaTests
     <Fact>
     Public Sub UnPgcQueEsperabaAntesDelInicioSeTomaIgual()
         Using renmevex As New Instancia()
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_esperaba.pgc"), PgcDosPaginas)
+            renmevex.Soltar("20261215120000_esperaba.pgc", PgcDosPaginas)
             renmevex.Arrancar()
             ComprobarPartidoYPendiente(renmevex, "20261215120000_esperaba.pgc")
         End Using
@@ -51,7 +51,7 @@ Public Class EscuchaTests
     Public Sub UnPgcCorruptoVaAPgcKO()
         Using renmevex As New Instancia()
             renmevex.Arrancar()
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_roto.pgc"), "esto no es un PGC")
+            renmevex.Soltar("20261215120000_roto.pgc", "esto no es un PGC")
             Instancia.Esperar(Function() renmevex.Ficheros("pgcKO").Length = 1, "el PGC corrupto en pgcKO")
             Assert.Equal({"20261215120000_roto.pgc"}, renmevex.Ficheros("pgcKO"))
             Assert.Contains("PGC defectuoso", renmevex.Log())

@@ -158,6 +158,19 @@ Public Class Instancia
         proceso.WaitForExit()
     End Sub
 
+    ''' <summary>
+    ''' Deja un fichero en la carpeta de escucha de una vez: se escribe fuera y se mueve, porque
+    ''' aquí RenmeVex puede leerlo mientras otro proceso aún lo escribe.
+    ''' </summary>
+    Public Sub Soltar(nombre As String, contenido() As Byte)
+        File.WriteAllBytes(Ruta(nombre), contenido)
+        File.Move(Ruta(nombre), Ruta("tmp", nombre))
+    End Sub
+
+    Public Sub Soltar(nombre As String, contenido As String)
+        Soltar(nombre, Text.Encoding.UTF8.GetBytes(contenido))
+    End Sub
+
     Public Function Log() As String
         Return Leer(Ruta("RenmeVex.log"))
     End Function

@@ -15,7 +15,7 @@ Public Class RouterTests
     End Function
 
     Private Shared Sub Soltar(renmevex As Instancia, nombre As String, ParamArray trazos() As String)
-        File.WriteAllText(renmevex.Ruta("tmp", nombre), "PGC" & vbLf & String.Join(vbLf, trazos) & vbLf)
+        renmevex.Soltar(nombre, "PGC" & vbLf & String.Join(vbLf, trazos) & vbLf)
     End Sub
 
     Private Shared Function Verdes(renmevex As Instancia) As Integer
@@ -55,12 +55,12 @@ Public Class RouterTests
     <Fact>
     Public Sub UnStf2SeConvierteYUnStf2CifradoSeEnviaTalCual()
         Using renmevex = ConRouter()
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_trazos.stf2"), "STF2Anoto STF" & vbLf & "10.20.30.5 1,1 2,2" & vbLf)
+            renmevex.Soltar("20261215120000_trazos.stf2", "STF2Anoto STF" & vbLf & "10.20.30.5 1,1 2,2" & vbLf)
             Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Length = 1, "la parte del STF2 convertido")
             Assert.Equal({"20261215120000_trazosconverted.pgc"}, renmevex.Ficheros("pgcOriginal"))
             Assert.StartsWith("PGC" & vbLf & "10.20.30.5", Instancia.Leer(renmevex.Ruta("router", "recibido1.pgc")))
 
-            File.WriteAllBytes(renmevex.Ruta("tmp", "cifrado.stf2cifrado"), {1, 2, 3, 250})
+            renmevex.Soltar("cifrado.stf2cifrado", {1, 2, 3, 250})
             Instancia.Esperar(Function() renmevex.Ficheros("pgcOK", "*.stf2cifrado").Length = 1, "el cifrado en pgcOK")
             Assert.Equal({CByte(1), CByte(2), CByte(3), CByte(250)}, File.ReadAllBytes(renmevex.Ruta("router", "recibido2.stf2cifrado")))
         End Using

@@ -8,7 +8,7 @@ Public Class VentanaTests
         Using renmevex As New Instancia()
             renmevex.Configurar("penStrokes", "0")
             renmevex.Arrancar()
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_fila.pgc"), Pgc)
+            renmevex.Soltar("20261215120000_fila.pgc", Pgc)
             Instancia.Esperar(Function() renmevex.Historial().Count = 1, "la fila del envío fallido")
             Instancia.Pulsar("^Limpiar lista$")
             Instancia.Esperar(Function() renmevex.Historial().Count = 0, "el historial vacío")
@@ -80,7 +80,7 @@ Public Class VentanaTests
 
             Instancia.Cerrar("^RenmeVex$")
             Instancia.Esperar(Function() Instancia.Xdotool("search --onlyvisible --name ""^Limpiar lista$""") = "", "la ventana oculta")
-            File.WriteAllText(renmevex.Ruta("tmp", "20261215120000_oculta.pgc"), Pgc)
+            renmevex.Soltar("20261215120000_oculta.pgc", Pgc)
             Instancia.Esperar(Function() renmevex.Ficheros("pgcOriginal").Length = 1, "el PGC tomado con la ventana oculta")
         End Using
     End Sub
