@@ -31,6 +31,7 @@ Public Class ProgramasTests
             renmevex.Configurar("TiempoAlmacen", "30")
             renmevex.Configurar("URLImpresion", renmevex.Ruta("genps", "genps.exe"))
             renmevex.Configurar("Impresora", "LaserPrueba")
+            renmevex.Configurar("RutaAdobe", renmevex.Ruta("gswin32c", "gsview32.exe"))
             renmevex.Arrancar()
             renmevex.Soltar("factura.pdf", "%PDF-1.4 factura")
             Instancia.Esperar(Function() Trabajos(renmevex, "gswin32c").Count = 1, "el trabajo de gswin32c")
@@ -50,6 +51,14 @@ Public Class ProgramasTests
             Instancia.Esperar(Function() Trabajos(renmevex, "gswin32c").Count = 2, "el trabajo de gsview32")
             Assert.Contains("programa=gsview32.exe", Trabajos(renmevex, "gswin32c")(1))
             Assert.Contains("impresora=LaserPrueba", Trabajos(renmevex, "gswin32c")(1))
+
+            ' Adobe Reader (RutaAdobe) se arranca desde la carpeta de RenmeVex con /t.
+            Instancia.Pulsar("^Adobe$")
+            renmevex.Soltar("recibo.pdf", "%PDF-1.4 recibo")
+            Instancia.Esperar(Function() Trabajos(renmevex).Count = 1, "el trabajo de Adobe Reader")
+            Assert.Contains("argumentos=/t | ", Trabajos(renmevex)(0))
+            Assert.Contains("trama_recibo.pdf | LaserPrueba", Trabajos(renmevex)(0))
+            Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Contains("recibo.pdf"), "el PDF impreso con Adobe en pgcOK")
         End Using
     End Sub
 

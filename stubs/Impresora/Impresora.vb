@@ -2,7 +2,8 @@
 ' carpetas, gsview32.exe y Adobe Reader), que no se pueden tener aquí y mandarían el trabajo
 ' a una impresora. Deja el trabajo recibido como un fichero en la carpeta cola\ de la
 ' carpeta desde la que se le arrancó: programa, carpeta, fichero, impresora, dispositivo y
-' argumentos. Termina con código 0.
+' argumentos. Termina con código 0; como Adobe Reader (/t), sigue abierto 30 segundos, que
+' es lo que RenmeVex espera antes de pedirle que cierre su ventana.
 Imports System.IO
 
 Module Impresora
@@ -27,6 +28,7 @@ Module Impresora
             "impresora=" & impresora,
             "dispositivo=" & dispositivo,
             "argumentos=" & String.Join(" | ", args)})
+        If args.Contains("/t") Then Threading.Thread.Sleep(30000)
         Return 0
     End Function
 End Module
