@@ -212,7 +212,6 @@ Public Class Instancia
         If router IsNot Nothing AndAlso Not router.HasExited Then router.Kill()
         ' GetStrokes, arrancado por RenmeVex desde ap701c\, no se cierra con él al matarlo.
         Process.Start("pkill", "-f " & Carpeta).WaitForExit()
-        If Environment.GetEnvironmentVariable("CONSERVAR") = "1" Then Exit Sub
         Try
             Directory.Delete(Carpeta, True)
         Catch ex As IOException
