@@ -38,8 +38,18 @@ Public Class Instancia
         config.Save(Ruta("RenmeVex.exe.config"))
     End Sub
 
+    ''' <summary>Una clave de appSettings, leída cuando RenmeVex no está a mitad de escribir el fichero.</summary>
     Public Function Configuracion(clave As String) As String
-        Return XDocument.Load(Ruta("RenmeVex.exe.config")).Descendants("add").First(Function(a) a.@key = clave).@value
+        Dim config As XDocument = Nothing
+        Esperar(Function()
+                    Try
+                        config = XDocument.Parse(Leer(Ruta("RenmeVex.exe.config")))
+                        Return True
+                    Catch ex As Xml.XmlException
+                        Return False
+                    End Try
+                End Function, "un RenmeVex.exe.config completo", 10)
+        Return config.Descendants("add").First(Function(a) a.@key = clave).@value
     End Function
 
     ''' <summary>Arranca RenmeVex y espera a que el log diga "Fin Inicio".</summary>
