@@ -261,7 +261,8 @@ Partial Public Class Principal
                 sender.ReportProgress(iContador * 100 / (iTotal * 2))
                 cFichero = CStr(miCola.Dequeue())
                 ' Retry entries carry the suffix .Reintento in the queue, which the file on disk
-                ' does not have.
+                ' does not have. Each entry starts as a first send.
+                bReintento = False
                 If cFichero.EndsWith(".Reintento") Then
                     cFichero = cFichero.Replace(".Reintento", "")
                     bReintento = True

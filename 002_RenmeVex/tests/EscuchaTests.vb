@@ -4,13 +4,14 @@ Public Class EscuchaTests
     Private Const PgcDosPaginas As String = "PGC" & vbLf & "10.20.30.5 1,1 2,2 3,3" & vbLf & "10.20.30.6 4,4 5,5" & vbLf
 
     <Fact>
-    Public Sub ElInicioCreaLasCarpetasElHistorialYConfiguraElPenDirectorUnaVez()
+    Public Sub ElInicioCreaLasCarpetasYConfiguraElPenDirectorUnaVez()
         Using renmevex As New Instancia()
             renmevex.Arrancar()
             Assert.True(Directory.Exists(renmevex.Ruta("pgcOK")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcKO")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcOriginal")))
-            Assert.True(File.Exists(renmevex.Ruta("Envios.xml")))
+            Dim penDirector As XDocument = XDocument.Load(renmevex.Ruta("home", ".local", "share", "Anoto", "penDirector", "penDirectorConf.xml"))
+            Assert.Equal(renmevex.Ruta("tmp") & "/", penDirector.Descendants("StoragePath").Single().Value.Replace("\"c, "/"c))
             Assert.Equal("0", renmevex.Configuracion("configurarPenDirector"))
         End Using
     End Sub

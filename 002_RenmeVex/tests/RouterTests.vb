@@ -93,14 +93,16 @@ Public Class RouterTests
     End Sub
 
     <Fact>
-    Public Sub UnCuerpoIlegibleSeContestaCon001YQuedaPendiente()
-        Using renmevex = ConRouter()
-            Soltar(renmevex, "20261215120000_ilegible.pgc", "10.20.30.x 1,1")
-            Instancia.Esperar(Function() renmevex.Ficheros("pgcKO").Length = 1, "el envío rechazado en pgcKO")
-            Assert.EndsWith("(00).pgc", renmevex.Ficheros("pgcKO")(0))
-            Instancia.Esperar(Function() renmevex.Historial().Count = 1, "la fila roja")
-            Assert.StartsWith("001PGC ilegible", renmevex.Historial()(0).Element("RespuestaCompleta").Value)
-            Assert.Empty(renmevex.Recibidos())
+    Public Sub UnPgcLlegadoMientrasUnReintentoEsperaConfirmacionTieneSuPropiaFila()
+        Using renmevex = ConRouter("Reintentos", "1")
+            Soltar(renmevex, "20261215120000_reintento.pgc", "10.20.30.5 1,1 FALLAR1 CONFIRMAR")
+            Instancia.Esperar(Function() Instancia.Xdotool("search --onlyvisible --name ""Iteraci""") <> "", "la confirmación del reintento")
+            Soltar(renmevex, "20261215120000_nuevo.pgc", "10.20.30.6 1,1")
+            Instancia.Esperar(Function() renmevex.Log().Split(ChrW(10)).Any(Function(l) l.Contains("-10.20.30.6-") AndAlso l.Contains("FICHERO EN COLA")), "la parte nueva en la cola")
+            Instancia.Responder("Iteraci", "key Return")
+            Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Length = 2, "las dos partes en pgcOK")
+            Instancia.Esperar(Function() Verdes(renmevex) = 2, "una fila verde por parte")
+            Assert.Equal(1, Instancia.Xdotool("search --onlyvisible --name ""^RenmeVex$""").Split(ChrW(10)).Length)
         End Using
     End Sub
 

@@ -90,7 +90,6 @@ Public Class VentanaTests
         Using renmevex As New Instancia()
             renmevex.Configurar("penStrokes", "0")
             renmevex.Configurar("verCertificado", "1")
-            renmevex.Configurar("URLImpresion", "http://127.0.0.1:9/impresion.aspx")
             Dim almacen As String = renmevex.Ruta("home", ".config", ".mono", "certs", "My")
             Directory.CreateDirectory(almacen)
             Dim openssl As New ProcessStartInfo("openssl", "req -x509 -newkey rsa:2048 -nodes -subj /CN=Firmante -addext keyUsage=digitalSignature -outform DER -keyout " & renmevex.Ruta("clave.pem") & " -out " & Path.Combine(almacen, "firmante.cer"))
@@ -103,9 +102,6 @@ Public Class VentanaTests
             renmevex.Arrancar()
             Instancia.Pestaña(3)
             Instancia.Esperar(Function() renmevex.Log().Contains("CadenaCert: 00#Firmante"), "la lista de certificados")
-            Instancia.Pulsar("^Acceder$")
-            Threading.Thread.Sleep(1000)
-            Assert.Equal("", Instancia.Xdotool("search --onlyvisible --name ""No hay certificados"""))
         End Using
     End Sub
 

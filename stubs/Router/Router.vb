@@ -7,7 +7,6 @@
 '     confirmación y uno con FOTO pide una foto (cabeceras Router-Interaction-*).
 '   interaccion.aspx: la respuesta a una confirmación (VALUE=YES da 000, VALUE=NO 001).
 '   foto.aspx: la foto (multipart, campo attachedFile), que se guarda y se confirma.
-'   recFirmaDigital.aspx: un PDF firmado; 002 y lo guardado.
 ' Uso: Router.exe [puerto (8085)] [carpeta (recibidos junto al programa)]
 Imports System.IO
 Imports System.Net
@@ -63,8 +62,6 @@ Module Router
                 contestacion = "Foto " & Guardar(foto, "jpg", peticion)
                 PedirInteraccion(respuesta, "CONFIRMATION", "Confirme la foto de " & id, "interaccion.aspx?id=" & id, "&accion=foto")
             End If
-        ElseIf pagina.EndsWith("/recfirmadigital.aspx") Then
-            contestacion = If(cuerpo.Length = 0, "001Cuerpo vacío", "002Recibido " & Guardar(cuerpo, "pdf", peticion))
         Else
             contestacion = Envio(cuerpo, texto, peticion, respuesta)
         End If
