@@ -482,17 +482,15 @@ namespace GetStrokes
                 // Check if processing is needed for this file type
                 try
                 {
-                    // The type index is used to pick a file ending before the range check below,
-                    // so a type value of 4 or more throws IndexOutOfRangeException here and the
-                    // encrypted branch further down is never reached; the catch then rethrows and
-                    // the remaining pen data items are not saved.
+                    // The type index is used to pick a file ending, so a type value of 4 or more
+                    // throws IndexOutOfRangeException here; the catch then rethrows and the
+                    // remaining pen data items are not saved.
                     int temp = (int) penData.GetDataType();
                     // Construct a filename. The file ending is dependent on the file type
                     fileName = Directorio + "\\" + _currentPen.GetId() + "-" + DateTime.Now.Ticks + FileEndings[temp];
 
-                    // With four endings, this is true only for a type value above 3, which the
-                    // lookup above has already rejected.
-                    if (temp > FileEndings.Length - 1)
+                    // The last ending, ".stf2cifrado", holds encrypted data, which is copied as it is.
+                    if (temp >= FileEndings.Length - 1)
                     {
                         escribirLog("DATOS CIFRADOS..");
                         // Guardamos los datos cifrados en un fichero

@@ -135,9 +135,11 @@ namespace GetStrokes.Tests
             {
                 ejecucion.Arrancar("\"" + ejecucion.Ruta("destino") + "\"");
                 Ejecucion.Esperar(() => ejecucion.Log().Contains("Carpeta de destino"), "el inicio");
-                ejecucion.Conectar("PEN-3", ("b.pgc", Pgc), ("c.pgc", new string('x', 53)));
-                Ejecucion.Esperar(() => ejecucion.Destino().Length == 1, "los trazos del bolígrafo nuevo");
-                Assert.Equal(Pgc, File.ReadAllText(Path.Combine(ejecucion.Ruta("destino"), ejecucion.Destino()[0])));
+                ejecucion.Conectar("PEN-3", ("b.pgc", Pgc), ("c.pgc", new string('x', 53)), ("d.stf2cifrado", new string('y', 53)));
+                Ejecucion.Esperar(() => ejecucion.Destino().Length == 2, "los trazos del bolígrafo nuevo");
+                Assert.Equal(Pgc, File.ReadAllText(Path.Combine(ejecucion.Ruta("destino"), ejecucion.Destino().Single(n => n.EndsWith(".pgc")))));
+                Assert.Equal(new string('y', 53), File.ReadAllText(Path.Combine(ejecucion.Ruta("destino"), ejecucion.Destino().Single(n => n.EndsWith(".stf2cifrado")))));
+                Assert.Contains("DATOS CIFRADOS", ejecucion.Log());
                 Assert.Equal("PEN-3", File.ReadAllText(ejecucion.Ruta("BoligrafosConectados.log")).Trim());
                 Assert.Contains("Hora Actualizada", ejecucion.Log());
 
@@ -147,7 +149,7 @@ namespace GetStrokes.Tests
 
                 Directory.Delete(ejecucion.Ruta("app", "boligrafos", "PEN-3"), true);
                 Ejecucion.Esperar(() => ejecucion.Log().Contains("INFO: Bolígrafo desconectado. PEN-3"), "la desconexión");
-                Assert.Single(ejecucion.Destino());
+                Assert.Equal(2, ejecucion.Destino().Length);
             }
         }
     }

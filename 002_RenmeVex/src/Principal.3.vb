@@ -344,9 +344,9 @@ Partial Public Class Principal
                 ' The argument is the listening path in double quotes; "\" before the closing quote
                 ' keeps the path's final backslash.
                 Proc.StartInfo.Arguments = Chr(34) & txtRutaEscucha.Text & "\" & Chr(34)
-                ' A non-empty VisorTrazos replaces the path argument entirely with "noborrar".
+                ' A non-empty VisorTrazos adds "noborrar" after the path argument.
                 If Not String.Compare(My.Settings.VisorTrazos, String.Empty) = 0 Then
-                    Proc.StartInfo.Arguments = "noborrar"
+                    Proc.StartInfo.Arguments = Proc.StartInfo.Arguments & " noborrar"
                 End If
                 Proc.StartInfo.RedirectStandardError = False
                 Proc.StartInfo.RedirectStandardOutput = False

@@ -96,10 +96,8 @@ Partial Public Class Principal
                             bBorrador = True
                         End If
 
-                        ' bBorrador is never reset inside the loop. From the first book not in
-                        ' bookscopiado onwards, every later book is written out on its own, even
-                        ' one already added to lstLibrosASacar.
-                        If bBorrador = True Then
+                        ' Only a book not in bookscopiado is written out on its own.
+                        If My.Settings.bookscopiado.IndexOf(nombreBook) = -1 Then
 
                             Try
                                 Dim outoutPGC As New Object

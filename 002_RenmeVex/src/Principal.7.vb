@@ -141,6 +141,7 @@ Partial Public Class Principal
                                         End If
 
                                         encontrado = False
+                                        errorbase64 = False
                                         ' The index in lblCertSelect counts only certificates
                                         ' whose key usage includes DigitalSignature, in store
                                         ' enumeration order. The page must count them the same
@@ -205,9 +206,6 @@ Partial Public Class Principal
                                             File.Delete(ficheroCertPdf)
                                         Catch ex As Exception
                                             EscribirLogFicheros("Error al escribir " & ficheroCertPdf.Replace(".pdf", "_fdo.pdf") & " " & ex.Message, "")
-                                            ' errorbase64 is declared outside the loop and is not
-                                            ' reset. Once set, later files are still signed but
-                                            ' not sent.
                                             errorbase64 = True
                                             MsgBox("Error al escribir " & ficheroCertPdf.Replace(".pdf", "_fdo.pdf"))
                                         End Try

@@ -100,6 +100,7 @@ Public Class ProgramasTests
             Instancia.Responder("File name:", "type --delay 20 " & renmevex.Ruta("HDVisorTrazos", "HDVisorTrazos.exe"), "key Return")
             reinicio.Join()
             Instancia.Esperar(Function() Instancia.Leer(renmevex.Ruta("GetStrokes.log")).Contains("No borrar STF2"), "GetStrokes con noborrar")
+            Instancia.Esperar(Function() Instancia.Leer(renmevex.Ruta("GetStrokes.log")).Contains("Carpeta de destino de los strokes: " & renmevex.Carpeta & "\tmp\"), "GetStrokes con la carpeta de escucha")
         End Using
     End Sub
 

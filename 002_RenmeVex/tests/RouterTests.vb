@@ -43,9 +43,10 @@ Public Class RouterTests
             Assert.Contains(renmevex.Ficheros("pgcOK"), Function(f) f.EndsWith("_1_20261215120000_copiado-1.pgc"))
             Assert.Contains(renmevex.Ficheros("pgcOK"), Function(f) f.EndsWith("_2_20261215120000_copiado-2.pgc"))
 
-            Soltar(renmevex, "20261215120000_mezcla.pgc", "10.20.30.7 3,3", "40.50.60.1 4,4", "40.50.60.9 5,5")
+            Soltar(renmevex, "20261215120000_mezcla.pgc", "40.50.60.1 4,4", "10.20.30.7 3,3", "40.50.60.9 5,5")
             Instancia.Esperar(Function() renmevex.Recibidos().Length = 4, "la parte propia y el BOOKS de los copiados")
             Assert.Contains(renmevex.Ficheros("pgcOK"), Function(f) f.Contains("-40.50.60.1-"))
+            Assert.DoesNotContain(renmevex.Ficheros("pgcOK"), Function(f) f.Contains("-10.20.30.7-"))
             Assert.Contains(renmevex.Ficheros("pgcOriginal"), Function(f) f.StartsWith("BOOKS-"))
             Assert.DoesNotContain(renmevex.Ficheros("pgcOK"), Function(f) f.Contains("40.50.60.9"))
             Assert.DoesNotContain("40.50.60.9", Instancia.Leer(renmevex.Ruta("router", "recibido4.pgc")) & Instancia.Leer(renmevex.Ruta("router", "recibido3.pgc")))
