@@ -6,12 +6,15 @@ Public Class EscuchaTests
     <Fact>
     Public Sub ElInicioCreaLasCarpetasYConfiguraElPenDirectorUnaVez()
         Using renmevex As New Instancia()
+            renmevex.Configurar("RutaEscucha", renmevex.Ruta("escucha"))
             renmevex.Arrancar()
+            Assert.True(Directory.Exists(renmevex.Ruta("escucha")))
+            Assert.Single(renmevex.Log().Split(ChrW(10)).Where(Function(l) l.Contains("Programa arrancado")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcOK")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcKO")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcOriginal")))
             Dim penDirector As XDocument = XDocument.Load(renmevex.Ruta("home", ".local", "share", "Anoto", "penDirector", "penDirectorConf.xml"))
-            Assert.Equal(renmevex.Ruta("tmp") & "/", penDirector.Descendants("StoragePath").Single().Value.Replace("\"c, "/"c))
+            Assert.Equal(renmevex.Ruta("escucha") & "/", penDirector.Descendants("StoragePath").Single().Value.Replace("\"c, "/"c))
             Assert.Equal("0", renmevex.Configuracion("configurarPenDirector"))
         End Using
     End Sub
