@@ -54,6 +54,12 @@ namespace GetStrokes
         private static bool borrarSTF2 = true;
 
         /// <summary>
+        /// Held while _currentPen is in use, so a pen that connects or disconnects, or the
+        /// periodic check, waits until the current pen's work is done.
+        /// </summary>
+        private static readonly object bloqueoBoligrafo = new object();
+
+        /// <summary>
         /// Sample info
         /// </summary>
         private static readonly string _info = "PELVALIA GET STROKES" + "\n" + "Pen Access Framework, version: " + PenManager.Version + "\n";
@@ -89,10 +95,11 @@ namespace GetStrokes
                 {
                     // Start the service if the current status is stopped.
                     escribirLog("Arrancando el servicio...");
+                    s.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromMinutes(1));
                     s.Start();
-                    // This waits with no timeout, so a service that never reaches Running blocks
-                    // the caller here.
-                    s.WaitForStatus(ServiceControllerStatus.Running);
+                    // A service that does not reach Running within a minute is reported below and
+                    // checked again on the next pass.
+                    s.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromMinutes(1));
                     escribirLog("Estado del servicio " + s.Status.ToString());
                 }
                 catch (Exception ex)
@@ -172,25 +179,27 @@ namespace GetStrokes
 
                     for (i = 0; i < existingPens.Length; i++)
                     {
-
-                        _currentPen = existingPens[i];
-
-                        _updateInfoResult = UpdatePenInfo();
-
-                        // The token builds a comma-separated id list, e.g. "A, B", which is logged
-                        // only when more than one pen is found.
-                        if (String.Compare(token, string.Empty) == 0)
+                        lock (bloqueoBoligrafo)
                         {
-                            token = _currentPen.GetId();                           
-                        }
-                        else
-                        {
-                            token = token + ", " + _currentPen.GetId();
-                        }
+                            _currentPen = existingPens[i];
 
-                        if (_currentPen != null && _updateInfoResult)
-                        {
-                            ProceedStrokes();
+                            _updateInfoResult = UpdatePenInfo();
+
+                            // The token builds a comma-separated id list, e.g. "A, B", which is logged
+                            // only when more than one pen is found.
+                            if (String.Compare(token, string.Empty) == 0)
+                            {
+                                token = _currentPen.GetId();                           
+                            }
+                            else
+                            {
+                                token = token + ", " + _currentPen.GetId();
+                            }
+
+                            if (_currentPen != null && _updateInfoResult)
+                            {
+                                ProceedStrokes();
+                            }
                         }
                     }
                     if (existingPens.Length > 1) 
@@ -225,27 +234,30 @@ namespace GetStrokes
                         }
                         else 
                         { 
-                            existingPens = penManager.EnumeratePens();
-                            string token = string.Empty;
-
-                            // This leaves _currentPen set to the last enumerated pen.
-                            for (i = 0; i < existingPens.Length; i++)
+                            lock (bloqueoBoligrafo)
                             {
-                                _currentPen = existingPens[i];
-                                UpdatePenInfo();
+                                existingPens = penManager.EnumeratePens();
+                                string token = string.Empty;
 
-                                if (String.Compare(token, string.Empty) == 0)
+                                // This leaves _currentPen set to the last enumerated pen.
+                                for (i = 0; i < existingPens.Length; i++)
                                 {
-                                    token = _currentPen.GetId();
+                                    _currentPen = existingPens[i];
+                                    UpdatePenInfo();
+
+                                    if (String.Compare(token, string.Empty) == 0)
+                                    {
+                                        token = _currentPen.GetId();
+                                    }
+                                    else
+                                    {
+                                        token = token + ", " + _currentPen.GetId();
+                                    }
                                 }
-                                else
+                                if (existingPens.Length > 1) 
                                 {
-                                    token = token + ", " + _currentPen.GetId();
+                                    escribirLog("INFO: Varios bolígrafos conectados " + token);
                                 }
-                            }
-                            if (existingPens.Length > 1) 
-                            {
-                                escribirLog("INFO: Varios bolígrafos conectados " + token);
                             }
                         }
                     }                    
@@ -482,14 +494,13 @@ namespace GetStrokes
                 // Check if processing is needed for this file type
                 try
                 {
-                    // The type index is used to pick a file ending, so a type value of 4 or more
-                    // throws IndexOutOfRangeException here; the catch then rethrows and the
-                    // remaining pen data items are not saved.
                     int temp = (int) penData.GetDataType();
-                    // Construct a filename. The file ending is dependent on the file type
-                    fileName = Directorio + "\\" + _currentPen.GetId() + "-" + DateTime.Now.Ticks + FileEndings[temp];
+                    // Construct a filename. The file ending is dependent on the file type; a type
+                    // beyond the known endings takes the last one.
+                    fileName = Directorio + "\\" + _currentPen.GetId() + "-" + DateTime.Now.Ticks + FileEndings[Math.Min(temp, FileEndings.Length - 1)];
 
-                    // The last ending, ".stf2cifrado", holds encrypted data, which is copied as it is.
+                    // The last ending, ".stf2cifrado", and any type beyond it hold encrypted data,
+                    // which is copied as it is.
                     if (temp >= FileEndings.Length - 1)
                     {
                         escribirLog("DATOS CIFRADOS..");
@@ -661,21 +672,24 @@ namespace GetStrokes
         /// <param name="pen">The newly connected pen</param>
         private static void penManager_PenConnected(IPen pen)
         {
-            // The handler shares _currentPen with the main loop and with the other handlers, so a
-            // second pen connecting during a download changes which pen id is used in file names.
-            _currentPen = pen;
-
-            // Log the bolígrafo to bolígrafos file
-            escribirBoligrafoConectado(_currentPen.GetId().ToString());
-            escribirLog("INFO: Bolígrafo conectado: " + _currentPen.GetId().ToString() + " - " + _currentPen.GetBatteryStatus().ToString() + "% de batería " + ((DateTime)_currentPen.PenProperties.GetProperty(PropertyID.PenTime)).ToLocalTime());
-
-            _updateInfoResult = UpdatePenInfo();
-            
-            if (_updateInfoResult)
+            lock (bloqueoBoligrafo)
             {
-                // The clock is set before the download and only when the pen info could be read.
-                EstablecerHoraBoligrafo();
-                ProceedStrokes();
+                // The handler shares _currentPen with the main loop and with the other handlers; the
+                // lock keeps it on this pen until its download is done.
+                _currentPen = pen;
+
+                // Log the bolígrafo to bolígrafos file
+                escribirBoligrafoConectado(_currentPen.GetId().ToString());
+                escribirLog("INFO: Bolígrafo conectado: " + _currentPen.GetId().ToString() + " - " + _currentPen.GetBatteryStatus().ToString() + "% de batería " + ((DateTime)_currentPen.PenProperties.GetProperty(PropertyID.PenTime)).ToLocalTime());
+
+                _updateInfoResult = UpdatePenInfo();
+            
+                if (_updateInfoResult)
+                {
+                    // The clock is set before the download and only when the pen info could be read.
+                    EstablecerHoraBoligrafo();
+                    ProceedStrokes();
+                }
             }
         }
 
@@ -685,10 +699,13 @@ namespace GetStrokes
         /// <param name="pen">The disconnected pen</param>
         private static void penManager_PenDisconnected(IPen pen)
         {
-            escribirLog("INFO: Bolígrafo desconectado. " + pen.GetId().ToString());
-            // This clears the current pen whichever pen disconnected.
-            _currentPen = null;
-            ClearPenInfo();
+            lock (bloqueoBoligrafo)
+            {
+                escribirLog("INFO: Bolígrafo desconectado. " + pen.GetId().ToString());
+                // This clears the current pen whichever pen disconnected.
+                _currentPen = null;
+                ClearPenInfo();
+            }
         }
 
         private static void escribirLog(String texto)

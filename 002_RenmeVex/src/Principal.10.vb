@@ -107,7 +107,7 @@ Partial Public Class Principal
                 Me.Invoke(New VerSiHayPGCsEnPgcKOD(AddressOf VerSiHayPGCsEnPgcKO))
             Else
                 ToolStripStatusLabel1.Text = "Hay Ficheros Sin Enviar. Pulse en Reenviar Pendientes"
-                oNotifyIcon.Icon = New Icon(PathAplicacion & "imagenes\red.ico")
+                CambiarIcono("imagenes\red.ico")
             End If
         End If
         Return pendientes

@@ -233,7 +233,8 @@ Partial Public Class Principal
 
         Try
             ' Assigning a Path to a folder that does not exist throws. The catch creates the
-            ' listening and pgcSplitter folders, and if that also fails the application ends.
+            ' listening and pgcSplitter folders and assigns the paths again, and if that also
+            ' fails the application ends.
             FSWSplit.Path = My.Settings.RutaEscucha.Replace("\", Path.DirectorySeparatorChar)
             FSW.Path = (PathAplicacion & "pgcSplitter\").Replace("\", Path.DirectorySeparatorChar)
             ' ruta donde se mueve el original para converir
@@ -244,6 +245,9 @@ Partial Public Class Principal
 
                 System.IO.Directory.CreateDirectory(My.Settings.RutaEscucha)
                 System.IO.Directory.CreateDirectory(PathAplicacion + "pgcSplitter\")
+                FSWSplit.Path = My.Settings.RutaEscucha.Replace("\", Path.DirectorySeparatorChar)
+                FSW.Path = (PathAplicacion & "pgcSplitter\").Replace("\", Path.DirectorySeparatorChar)
+                FSWGetstrokes.Path = PathAplicacion.Replace("\", Path.DirectorySeparatorChar)
             Catch ex As Exception
                 MsgBox("No existe la carpeta tmp o pgcSplitter")
                 End
@@ -268,12 +272,12 @@ Partial Public Class Principal
         Try
             ' If the history cannot be read, Envios.bak overwrites Envios.xml and the read is
             ' retried once. A second failure is reported to the user as missing write permission.
-            dt.ReadXml("Envios.xml")
+            dt.ReadXml(PathAplicacion & "Envios.xml")
         Catch
             File.Copy(PathAplicacion & "Envios.bak", PathAplicacion & "Envios.xml", True)
 
             Try
-                dt.ReadXml("Envios.xml")
+                dt.ReadXml(PathAplicacion & "Envios.xml")
             Catch ex As Exception
                 EscribirLogFicheros("La carpeta " & PathAplicacion + " no tiene permisos de escritura, por favor asigneselos para un correcto funcionamiento", "")
                 MsgBox("La carpeta " & PathAplicacion + " no tiene permisos de escritura, por favor asigneselos para un correcto funcionamiento")

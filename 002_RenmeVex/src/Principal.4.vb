@@ -85,7 +85,7 @@ Partial Public Class Principal
                     PSImprimirPDF.StartInfo.UseShellExecute = False
                     PSImprimirPDF.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
                     PSImprimirPDF.StartInfo.FileName = txtURLImpresion.Text
-                    PSImprimirPDF.StartInfo.Arguments = """" & e.FullPath & """"
+                    PSImprimirPDF.StartInfo.Arguments = """" & ImageFile.FullName & """"
                     PSImprimirPDF.StartInfo.RedirectStandardError = False
                     PSImprimirPDF.StartInfo.RedirectStandardOutput = False
                     PSImprimirPDF.StartInfo.UseShellExecute = False
@@ -118,7 +118,7 @@ Partial Public Class Principal
                         If File.Exists(ficheroTrama) Then
                             lblProgreso.Text = "Fichero con trama generado"
                             impresion(ficheroTrama, 0, 0)
-                            While Not MoverAOK(e.FullPath)
+                            While Not MoverAOK(ImageFile.FullName) And System.IO.File.Exists(ImageFile.FullName)
                                 Threading.Thread.Sleep(1000)
                             End While
                         Else
@@ -127,7 +127,7 @@ Partial Public Class Principal
 
                         'Borramos el documento original
                         Try
-                            File.Delete(e.FullPath)
+                            File.Delete(ImageFile.FullName)
                         Catch ex As Exception
                         End Try
                     End If
@@ -224,22 +224,23 @@ Partial Public Class Principal
                     PSVisorTrazos.Close()
                 Else
                     SyncLock STF2conversion
-                        Dim stf2 As System.IO.FileStream = File.Open(ImageFile.FullName, IO.FileMode.Open)
-                        Dim ms As System.IO.MemoryStream = Anoto.Live.InkConverter.InkConverter.ConvertStfToPgc11(stf2, Anoto.Live.Ink.ConversionOptions.ConvertAllStrokes, "Anoto Live Pen 2")
+                        Using stf2 As System.IO.FileStream = File.Open(ImageFile.FullName, IO.FileMode.Open)
+                            Dim ms As System.IO.MemoryStream = Anoto.Live.InkConverter.InkConverter.ConvertStfToPgc11(stf2, Anoto.Live.Ink.ConversionOptions.ConvertAllStrokes, "Anoto Live Pen 2")
 
-                        If ms.Length = 0 Then
-                            EscribirLogFicheros("FSWSplit_Created", " Conversión a PGC No strokes en el fichero stf file")
-                        Else
-                            Dim fs2 As New System.IO.FileStream(ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"), IO.FileMode.Create)
-                            'move to BOF to enable copy of the bytes from Start of the stream:
-                            ms.Position = 0
-                            ms.CopyTo(fs2)
-                            EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"))
-                            'close the memorystream:
-                            stf2.Close()
-                            fs2.Close()
-                            ms.Close()
-                        End If
+                            If ms.Length = 0 Then
+                                EscribirLogFicheros("FSWSplit_Created", " Conversión a PGC No strokes en el fichero stf file")
+                            Else
+                                Dim fs2 As New System.IO.FileStream(ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"), IO.FileMode.Create)
+                                'move to BOF to enable copy of the bytes from Start of the stream:
+                                ms.Position = 0
+                                ms.CopyTo(fs2)
+                                EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"))
+                                'close the memorystream:
+                                stf2.Close()
+                                fs2.Close()
+                                ms.Close()
+                            End If
+                        End Using
                     End SyncLock
                 End If
             End If
@@ -311,7 +312,8 @@ Partial Public Class Principal
             End While
             If System.IO.File.Exists(ficheroOrigen) Then System.IO.File.Delete(ficheroOrigen)
         Catch ex As Exception
-            'No hacemos nada
+            'El que llama registra el error y no envía nada
+            Throw
         End Try
 
         Return nuevoFichero
@@ -649,7 +651,7 @@ Partial Public Class Principal
                 WebBrowser1.Navigate(My.Settings.URLImpresion _
                                      & "?pdf=1" _
                                      & "&idpuesto=" & My.Settings.IDPuesto _
-                                     & "&nombre=" & filepdf.Name _
+                                     & "&nombre=" & Uri.EscapeDataString(filepdf.Name) _
                                      & "&metodoimpresion=" + My.Settings.MetodoImpresion, "", ficheroPDFLeido, "Content-Type: multipart/form-data")
                 EscribirLogFicheros(My.Settings.URLImpresion, "Llamada completada a la url de impresión")
             End SyncLock

@@ -86,9 +86,10 @@ Partial Public Class Principal
 
                         nombreBook = menosSalto(0) & "." & LibroActual.Split(".")(1) & "." & LibroActual.Split(".")(2)
 
-                        ' This is a substring search on the setting text, not a lookup in a list,
-                        ' so a book name found anywhere inside bookscopiado counts as copied.
-                        If My.Settings.bookscopiado.IndexOf(nombreBook) <> -1 Then
+                        ' The book counts as copied when bookscopiado holds it whole, not as a part
+                        ' of a longer address.
+                        Dim bCopiado As Boolean = System.Text.RegularExpressions.Regex.IsMatch(My.Settings.bookscopiado, "(?<![\d.])" & System.Text.RegularExpressions.Regex.Escape(nombreBook) & "(?![\d.])")
+                        If bCopiado Then
                             lstLibrosASacar.Add(LibroActual)
                             bSacar = True
 
@@ -97,7 +98,7 @@ Partial Public Class Principal
                         End If
 
                         ' Only a book not in bookscopiado is written out on its own.
-                        If My.Settings.bookscopiado.IndexOf(nombreBook) = -1 Then
+                        If Not bCopiado Then
 
                             Try
                                 Dim outoutPGC As New Object
@@ -107,7 +108,8 @@ Partial Public Class Principal
                                 Dim Nombre As String
                                 Nombre = Guid.NewGuid.ToString().ToUpper()
                                 ' This needs the source name to be at least 14 characters long. A
-                                ' shorter name throws here and ends up in the MsgBox below.
+                                ' shorter name throws here and ends up in the MsgBox below, and the
+                                ' file stays where it is.
                                 Dim NewFile As String = PathAplicacion & "pgcSplitter\" & oInfoFichero.Name.Substring(0, 14) & "-" & LibroActual & "-" & Nombre & ".pgc"
                                 _FileNew.Write(NewFile, outoutPGC)
                                 EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt") & " " & NewFile, "GENERADO")
@@ -117,6 +119,7 @@ Partial Public Class Principal
                                 EscribirLogFicheros("", "Productor invocado")
                             Catch ex As Exception
                                 MsgBox("Error escribiendo fichero" & ex.Message)
+                                Throw
                             End Try
                         End If
                     End If
@@ -136,6 +139,7 @@ Partial Public Class Principal
                         _FileNew.Write(My.Settings.RutaEscucha & "BOOKS-" & Nombre & ".pgc", GeneratedPGC)
                     Catch ex As Exception
                         MsgBox("Error escribiendo fichero" & ex.Message)
+                        Throw
                     End Try
 
                 End If
@@ -174,6 +178,7 @@ Partial Public Class Principal
     ''' </summary>
     Private Sub SplitPGCCopiado(ByVal FileName As String)
         Dim RestoLibros As String = ""
+        Dim iEncolados As Integer = 0
 
         EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt"), "ANTES DE SYNCLOCK")
 
@@ -239,6 +244,7 @@ Partial Public Class Principal
 
                 EscribirLogFicheros(NewFile, "GENERADO")
                 miCola.Enqueue(NewFile)
+                iEncolados = iEncolados + 1
 
                 productor()
             Next
@@ -247,10 +253,14 @@ Partial Public Class Principal
         Catch ex As Exception
             EscribirLogFicheros(FileName, "Error splitPGC: ")
             EscribirLogFicheros(ex.Message, "Excepcion ")
-            Dim infoGeneral As New FileInfo(FileName)
-            System.IO.File.Move(FileName, PathAplicacion & "pgcSplitter\" & infoGeneral.Name)
-            miCola.Enqueue(PathAplicacion & "pgcSplitter\" & infoGeneral.Name)
-            productor()
+            ' The whole original is sent only when no licence went out on its own. A copy is
+            ' sent, so the caller still moves the original to pgcOriginal.
+            If iEncolados = 0 Then
+                Dim infoGeneral As New FileInfo(FileName)
+                System.IO.File.Copy(FileName, PathAplicacion & "pgcSplitter\" & infoGeneral.Name)
+                miCola.Enqueue(PathAplicacion & "pgcSplitter\" & infoGeneral.Name)
+                productor()
+            End If
         Finally
             'BORRAMOS LOS PADs DE la carpeta Anoto cuando terminamos el splitter del PGC
             Try
@@ -284,7 +294,7 @@ Partial Public Class Principal
             Try
                 info.CopyTo(directorioAnoto & info.Name, True)
             Catch ex As Exception
-
+                Throw
             End Try
 
         Next
@@ -391,7 +401,7 @@ Partial Public Class Principal
             oInfoFichero = New FileInfo(nombre)
 
             ToolStripStatusLabel1.Text = "Enviando " & oInfoFichero.Name & " ..."
-            oNotifyIcon.Icon = New System.Drawing.Icon(PathAplicacion & "imagenes\orange.ico")
+            CambiarIcono("imagenes\orange.ico")
 
             oTimer.Start()
         End If
@@ -400,15 +410,24 @@ Partial Public Class Principal
 
     Private Sub oTimer_Tick(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles oTimer.Tick
         If bColor = False Then
-            oNotifyIcon.Icon = New System.Drawing.Icon(PathAplicacion & "imagenes\darkgreen.ico")
+            CambiarIcono("imagenes\darkgreen.ico")
             Me.Refresh()
             bColor = True
         Else
-            oNotifyIcon.Icon = New System.Drawing.Icon(PathAplicacion & "imagenes\orange.ico")
+            CambiarIcono("imagenes\orange.ico")
             Me.Refresh()
             bColor = False
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Shows another icon in the notification area and releases the one it replaces.
+    ''' </summary>
+    Private Sub CambiarIcono(ByVal fichero As String)
+        Dim iconoAnterior As System.Drawing.Icon = oNotifyIcon.Icon
+        oNotifyIcon.Icon = New System.Drawing.Icon(PathAplicacion & fichero)
+        If iconoAnterior IsNot Nothing Then iconoAnterior.Dispose()
     End Sub
 
 End Class

@@ -38,7 +38,10 @@ Partial Public Class Principal
                         drFila = aLinEnvio
                     End If
                 Next
-            Else
+                ' A retry whose row is no longer in the history gets a new row.
+                If drFila Is Nothing Then Reintento = False
+            End If
+            If Not Reintento Then
                 'En el segundo envio de fotos solo busca las fotos, hay que crearlas nuevas
                 If drFila Is Nothing Then
                     drFila = dt.NewRow
@@ -53,7 +56,7 @@ Partial Public Class Principal
             drFila("RespuestaCompleta") = respuesta & vbNewLine & "Fichero: " & fiNombre.Name & vbNewLine & "URL:" & My.Settings.URL
             drFila("EnvioOK") = False
             If respuesta.ToString.StartsWith("000") Then
-                respuesta = respuesta.Replace("000", "")
+                respuesta = respuesta.Substring(3)
                 respuesta = "Enviado Correctamente " & respuesta
                 drFila("EnvioOK") = True
             ElseIf respuesta.ToString.StartsWith("002") Then
@@ -66,7 +69,7 @@ Partial Public Class Principal
                     System.Diagnostics.Process.Start(oUriRespuesta.AbsoluteUri)
                     respuesta = "Enviado Correctamente. Pulse para visualizar"
                 Else
-                    respuesta = respuesta.Replace("002", "")
+                    respuesta = respuesta.Substring(3)
                     respuesta = "Enviado Correctamente " & respuesta
                 End If
 
@@ -105,7 +108,7 @@ Partial Public Class Principal
             If respuesta.ToString.StartsWith("003") Then
                 drFila("EnvioOK") = True
 
-                respuesta = respuesta.Replace("003", "")
+                respuesta = respuesta.Substring(3)
 
 
                 ' This dialog blocks the UI thread, and through Invoke it also blocks the worker
@@ -124,7 +127,7 @@ Partial Public Class Principal
             If drFila("EnvioOK") = True Then
                 Try
                     File.Move(nombre, PathAplicacion & "pgcOK\" & fiNombre.Name)
-                    oNotifyIcon.Icon = New Icon(PathAplicacion & "imagenes\negro.ico")
+                    CambiarIcono("imagenes\negro.ico")
                 Catch ex As Exception
                     EscribirLogFicheros(nombre, "-Error escribiendo pgcOK: ")
                     EscribirLogFicheros(ex.Message, "Excepcion: ")
@@ -134,7 +137,7 @@ Partial Public Class Principal
                 Try
                     File.Move(nombre, PathAplicacion & "pgcKO\" & fiNombre.Name)
                     ToolStripStatusLabel1.Text = "Hay Ficheros Sin Enviar. Pulse en Reenviar Pendientes"
-                    oNotifyIcon.Icon = New Icon(PathAplicacion & "imagenes\red.ico")
+                    CambiarIcono("imagenes\red.ico")
 
                     My.Computer.Audio.Play(PathAplicacion & "sonidos\error.wav", AudioPlayMode.Background)
                     oNotifyIcon.ShowBalloonTip(1000, "Hay Ficheros Sin Enviar", "Pulse en Reenviar Pendientes", ToolTipIcon.Error)
@@ -154,9 +157,8 @@ Partial Public Class Principal
                 dt.Rows.Add(drFila)
 
             End If
-            ' A relative path, so it resolves against the working directory. The schema is written
-            ' so the column types survive a reload.
-            dt.WriteXml("Envios.xml", XmlWriteMode.WriteSchema)
+            ' The schema is written so the column types survive a reload.
+            dt.WriteXml(PathAplicacion & "Envios.xml", XmlWriteMode.WriteSchema)
             BindingSource1.DataSource = dt
             dgv.DataSource = BindingSource1.DataSource
             dgv.Refresh()
@@ -178,7 +180,7 @@ Partial Public Class Principal
                 BackgroundWorker2.RunWorkerAsync()
             End If
         Catch ex As Exception
-            EscribirLogFicheros("", "-Error en Productor: " & ex.InnerException.ToString & " " & ex.Message)
+            EscribirLogFicheros("", "-Error en Productor: " & If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, "") & " " & ex.Message)
             EscribirLogFicheros("", "-BackgroundWorker2.IsBusy: " & BackgroundWorker2.IsBusy.ToString)
         End Try
 
@@ -209,7 +211,7 @@ Partial Public Class Principal
             If e.Cancelled = True Then
                 MsgBox("Cancelado")
             ElseIf Not e.Error Is Nothing Then
-                MsgBox("Error Background: " & e.Error.Message & e.Error.InnerException.ToString)
+                MsgBox("Error Background: " & e.Error.Message & If(e.Error.InnerException IsNot Nothing, e.Error.InnerException.ToString, ""))
             Else
                 EscribirLogFicheros("RenmeVex.log", "-Llamando a Reintentar")
                 Reintentar()
@@ -217,7 +219,7 @@ Partial Public Class Principal
                 Me.ToolStripStatusLabel1.Text = "Listo"
             End If
         Catch ex As Exception
-            EscribirLogFicheros("RenmeVex.log", "-Error en BackgroundWorker2: " & ex.InnerException.ToString)
+            EscribirLogFicheros("RenmeVex.log", "-Error en BackgroundWorker2: " & If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, ""))
         End Try
 
     End Sub
@@ -399,18 +401,20 @@ Partial Public Class Principal
                 EscribirLogFicheros(cFichero, "RESPUESTA OBTENIDA")
                 ActualizarFormularioEnviado(cRespuesta, cFichero, bReintento)
                 aBytes = Nothing
-                ' The summary is shown only once the queue is empty. VerSiHayPGCsEnPgcKO returns 0
-                ' when nothing is pending.
+                ' The summary is shown only once the queue is empty, through the window's thread.
+                ' VerSiHayPGCsEnPgcKO returns 0 when nothing is pending.
                 If miCola.Count = 0 Then
-                    If VerSiHayPGCsEnPgcKO() = 0 Then
-                        oNotifyIcon.ShowBalloonTip(1000, "Envíos finalizados", "Envíos finalizados", ToolTipIcon.Info)
-                        My.Computer.Audio.Play(PathAplicacion & "sonidos\correcto.wav", AudioPlayMode.Background)
-                        ToolStripStatusLabel1.Text = "Envíos finalizados"
-                    Else
-                        oNotifyIcon.ShowBalloonTip(1000, "Envíos finalizados", "Se finalizaron los envíos, pero algunos quedaron pendientes", ToolTipIcon.Error)
-                        My.Computer.Audio.Play(PathAplicacion & "sonidos\error.wav", AudioPlayMode.Background)
-                        ToolStripStatusLabel1.Text = "Envíos pendientes"
-                    End If
+                    Me.Invoke(New MethodInvoker(Sub()
+                        If VerSiHayPGCsEnPgcKO() = 0 Then
+                            oNotifyIcon.ShowBalloonTip(1000, "Envíos finalizados", "Envíos finalizados", ToolTipIcon.Info)
+                            My.Computer.Audio.Play(PathAplicacion & "sonidos\correcto.wav", AudioPlayMode.Background)
+                            ToolStripStatusLabel1.Text = "Envíos finalizados"
+                        Else
+                            oNotifyIcon.ShowBalloonTip(1000, "Envíos finalizados", "Se finalizaron los envíos, pero algunos quedaron pendientes", ToolTipIcon.Error)
+                            My.Computer.Audio.Play(PathAplicacion & "sonidos\error.wav", AudioPlayMode.Background)
+                            ToolStripStatusLabel1.Text = "Envíos pendientes"
+                        End If
+                    End Sub))
                 End If
             End While
         Catch ex As Exception
@@ -455,9 +459,9 @@ Partial Public Class Principal
             Catch ex As Exception
                 ' Per-file failures are written straight to RenmeVex.log, and the loop goes on
                 ' with the next file.
-                Dim sw As New System.IO.StreamWriter("RenmeVex.log", True)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero " & cPathFichero)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
+                Dim sw As New System.IO.StreamWriter(PathAplicacion & "RenmeVex.log", True)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero " & cPathFichero)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
                 sw.Flush()
                 sw.Close()
             End Try
@@ -479,9 +483,9 @@ Partial Public Class Principal
                     Principal.EscribirLogFicheros("Fichero Borrado", "")
                 End If
             Catch ex As Exception
-                Dim sw As New System.IO.StreamWriter("RenmeVex.log", True)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pdf: " & cPathFichero)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
+                Dim sw As New System.IO.StreamWriter(PathAplicacion & "RenmeVex.log", True)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pdf: " & cPathFichero)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
                 sw.Flush()
                 sw.Close()
             End Try
@@ -498,9 +502,9 @@ Partial Public Class Principal
 
                 End If
             Catch ex As Exception
-                Dim sw As New System.IO.StreamWriter("RenmeVex.log", True)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pdf: " & cPathFichero)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
+                Dim sw As New System.IO.StreamWriter(PathAplicacion & "RenmeVex.log", True)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pdf: " & cPathFichero)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
                 sw.Flush()
                 sw.Close()
             End Try
@@ -529,9 +533,9 @@ Partial Public Class Principal
                     fichero.Delete()
                 End If
             Catch ex As Exception
-                Dim sw As New System.IO.StreamWriter("RenmeVex.log", True)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero " & carpetaPGC & ": " & cPathFichero)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
+                Dim sw As New System.IO.StreamWriter(PathAplicacion & "RenmeVex.log", True)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero " & carpetaPGC & ": " & cPathFichero)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
                 sw.Flush()
                 sw.Close()
             End Try
@@ -545,9 +549,9 @@ Partial Public Class Principal
                     fichero.Delete()
                 End If
             Catch ex As Exception
-                Dim sw As New System.IO.StreamWriter("RenmeVex.log", True)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pgcOriginal: " & cPathFichero)
-                sw.WriteLine(String.Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
+                Dim sw As New System.IO.StreamWriter(PathAplicacion & "RenmeVex.log", True)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-Error borrando fichero pgcOriginal: " & cPathFichero)
+                sw.WriteLine(Format(Now(), "yyyy/MM/dd-HH:mm") & "-excepcion: " & ex.Message)
                 sw.Flush()
                 sw.Close()
             End Try
@@ -561,7 +565,7 @@ Partial Public Class Principal
     Private Sub BorrarDT()
         dt.Clear()
 
-        dt.WriteXml("Envios.xml", XmlWriteMode.WriteSchema)
+        dt.WriteXml(PathAplicacion & "Envios.xml", XmlWriteMode.WriteSchema)
         dgv.DataSource = dt
     End Sub
     ''' <summary>

@@ -237,6 +237,7 @@ Partial Public Class Principal
                                             End Try
                                         End If
                                     Else
+                                        fichCert.Close()
                                         MsgBox("Error en la recepción del fichero a firmar, no se ha podido recomponer base64", vbOKOnly + vbCritical)
                                         EscribirLogFicheros("Error en la recepción del fichero a firmar, no se ha podido recomponer base64 ", ficheroCertPdf)
                                     End If
@@ -335,6 +336,7 @@ Partial Public Class Principal
                     WebBrowser1.Visible = True
                     oTimer.Stop()
                 Else
+                    fichPS.Close()
                     MsgBox("Error en la recepción del fichero a imprimir", vbOKOnly + vbCritical)
                 End If
             Else
@@ -488,11 +490,13 @@ Partial Public Class Principal
                     ' This blocks the UI thread until the printing process exits.
                     proceso.WaitForExit()
                 End If
+                proceso.Dispose()
                 proceso = Nothing
             Catch ex As System.Exception
 
                 MsgBox("Impresión: " & ex.Message)
             Finally
+                If proceso IsNot Nothing Then proceso.Dispose()
             End Try
         End If
     End Sub

@@ -103,9 +103,10 @@ Partial Public Class Principal
             Dim fichero As New FileInfo(FD.FileName)
             Try
                 ' This copies into the saved watch folder, not the text box, and overwrites a file
-                ' with the same name. Errors are ignored.
+                ' with the same name. A failed copy is shown to the user.
                 fichero.CopyTo(My.Settings.RutaEscucha & fichero.Name, True)
             Catch ex As Exception
+                MsgBox("No se ha podido copiar " & fichero.Name & ": " & ex.Message, vbOKOnly + vbCritical)
             End Try
         End If
     End Sub
@@ -126,7 +127,7 @@ Partial Public Class Principal
                 Try
                     fichero.CopyTo(My.Settings.RutaEscucha & fichero.Name, True)
                 Catch ex As Exception
-
+                    MsgBox("No se ha podido copiar " & fichero.Name & ": " & ex.Message, vbOKOnly + vbCritical)
                 End Try
             End If
         Next
@@ -153,9 +154,9 @@ Partial Public Class Principal
     End Sub
 
     ''' <summary>
-    ''' This starts a new Word instance through late binding. A4 is set only on the open document
-    ''' before export. The document is not saved, and failures are only logged, so callers can only
-    ''' check whether the output file exists.
+    ''' This starts a new Word instance through late binding and closes it at the end. A4 is set
+    ''' only on the open document before export. The document is not saved, and failures are only
+    ''' logged, so callers can only check whether the output file exists.
     ''' </summary>
     Sub WordToPdf(ficheroWord As String, ficheroSalida As String)
         Dim filename As String = ficheroWord
@@ -183,7 +184,8 @@ Partial Public Class Principal
             If doc IsNot Nothing Then doc.Close()
             Exit Sub
         Finally
-            ' Only the references are dropped here.
+            ' Word is closed and the references are dropped here.
+            If app IsNot Nothing Then app.Quit()
             app = Nothing
 
             doc = Nothing
@@ -261,9 +263,10 @@ Partial Public Class Principal
                 Dim bytesCert As Byte() = ASCIIEncoding.UTF8.GetBytes(cadenaCert)
                 Dim bytesPass As Byte()
                 Dim datoPass As String = Me.txtUsuarioCert.Text & ";" & Me.txtPasswordCert.Text
-                ' The credentials travel as "user;password", encrypted and then Base64-encoded.
+                ' The credentials travel as "user;password", encrypted and then Base64-encoded, in
+                ' the body of a POST rather than in the address.
                 bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar3(datoPass))
-                WebBrowserCert.Url = New Uri(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/firmadigital.aspx?cert=" & Convert.ToBase64String(bytesCert) & "&usuario=" & Convert.ToBase64String(bytesPass) & "&idpuesto=" & My.Settings.IDPuesto)
+                WebBrowserCert.Navigate(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/firmadigital.aspx?cert=" & Convert.ToBase64String(bytesCert) & "&idpuesto=" & My.Settings.IDPuesto, "", Encoding.ASCII.GetBytes("usuario=" & Uri.EscapeDataString(Convert.ToBase64String(bytesPass))), "Content-Type: application/x-www-form-urlencoded")
                 WebBrowserCert.Update()
                 Exit Sub
             Else
@@ -367,10 +370,10 @@ Partial Public Class Principal
             Dim bytesPass As Byte()
             Dim datoPass As String = Me.txtUsuarioFirmaWacom.Text & ";" & Me.txtPasswordFirmaWacom.Text
             bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar3(datoPass))
-            WebBrowserFirmaWacom.Url = New Uri(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/FirmaWacom.aspx?&usuario=" & Convert.ToBase64String(bytesPass) & "&idpuesto=" & My.Settings.IDPuesto)
+            WebBrowserFirmaWacom.Navigate(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/FirmaWacom.aspx?idpuesto=" & My.Settings.IDPuesto, "", Encoding.ASCII.GetBytes("usuario=" & Uri.EscapeDataString(Convert.ToBase64String(bytesPass))), "Content-Type: application/x-www-form-urlencoded")
             WebBrowserFirmaWacom.Update()
         Else
-            mostrarTextoCertificado("No se ha podido cargar la página de envío a wacom, configúrela correctamente en la sección URL IMPRESIÓN")
+            mostrarTextoFirmaWacom("No se ha podido cargar la página de envío a wacom, configúrela correctamente en la sección URL IMPRESIÓN")
         End If
 
     End Sub
@@ -609,6 +612,7 @@ Partial Public Class Principal
                                 sWebRqstConf.ContentLength = 0
 
 
+                                webResponse.Close()
                                 webResponse = sWebRqstConf.GetResponse()
                                 ' Only the first line of the confirmation reply is kept, read as
                                 ' code page 1252.
@@ -620,6 +624,7 @@ Partial Public Class Principal
 
                             End If
                         Loop While seguirRespondiendo
+                        webResponse.Close()
 
                     Else
                         ' When the dialog is cancelled, nothing is sent.
@@ -631,10 +636,11 @@ Partial Public Class Principal
             Loop While sigueEnviando
 
             ' This is Nothing when no confirmation reply was read. Any exception, including a bad
-            ' proxy address, is logged and also returns Nothing.
+            ' proxy address, is logged and returned as a pending send (001).
             Return respuesta
         Catch ex As Exception
             EscribirLogFicheros("Error al subir foto", ex.Message)
+            Return "001" & ex.Message
         End Try
 
     End Function

@@ -3,11 +3,12 @@ Public Class EscuchaTests
 
     Private Const PgcDosPaginas As String = "PGC" & vbLf & "10.20.30.5 1,1 2,2 3,3" & vbLf & "10.20.30.6 4,4 5,5" & vbLf
 
+    ''' <summary>Arrancado desde otra carpeta, con una carpeta de escucha que aún no existe.</summary>
     <Fact>
     Public Sub ElInicioCreaLasCarpetasYConfiguraElPenDirectorUnaVez()
         Using renmevex As New Instancia()
             renmevex.Configurar("RutaEscucha", renmevex.Ruta("escucha"))
-            renmevex.Arrancar()
+            renmevex.Arrancar(renmevex.Ruta("home"))
             Assert.True(Directory.Exists(renmevex.Ruta("escucha")))
             Assert.Single(renmevex.Log().Split(ChrW(10)).Where(Function(l) l.Contains("Programa arrancado")))
             Assert.True(Directory.Exists(renmevex.Ruta("pgcOK")))
@@ -16,6 +17,9 @@ Public Class EscuchaTests
             Dim penDirector As XDocument = XDocument.Load(renmevex.Ruta("home", ".local", "share", "Anoto", "penDirector", "penDirectorConf.xml"))
             Assert.Equal(renmevex.Ruta("escucha") & "/", penDirector.Descendants("StoragePath").Single().Value.Replace("\"c, "/"c))
             Assert.Equal("0", renmevex.Configuracion("configurarPenDirector"))
+            File.WriteAllText(renmevex.Ruta("20261215120000_nueva.pgc"), PgcDosPaginas)
+            File.Move(renmevex.Ruta("20261215120000_nueva.pgc"), renmevex.Ruta("escucha", "20261215120000_nueva.pgc"))
+            Instancia.Esperar(Function() renmevex.Historial().Count > 0, "la fila en el Envios.xml del programa")
         End Using
     End Sub
 

@@ -52,10 +52,10 @@ Public Class Instancia
         Return config.Descendants("add").First(Function(a) a.@key = clave).@value
     End Function
 
-    ''' <summary>Arranca RenmeVex y espera a que el log diga "Fin Inicio".</summary>
-    Public Sub Arrancar()
-        Dim inicio As New ProcessStartInfo("mono", "RenmeVex.exe")
-        inicio.WorkingDirectory = Carpeta
+    ''' <summary>Arranca RenmeVex (desde su carpeta o desde otra) y espera a que el log diga "Fin Inicio".</summary>
+    Public Sub Arrancar(Optional directorio As String = Nothing)
+        Dim inicio As New ProcessStartInfo("mono", Ruta("RenmeVex.exe"))
+        inicio.WorkingDirectory = If(directorio, Carpeta)
         inicio.UseShellExecute = False
         inicio.RedirectStandardInput = True
         inicio.EnvironmentVariables("MONO_IOMAP") = "all"

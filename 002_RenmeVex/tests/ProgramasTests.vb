@@ -43,14 +43,17 @@ Public Class ProgramasTests
             Assert.Contains("trama_factura.pdf", trabajo)
             Assert.Equal("%PDF-1.4 factura", Instancia.Leer(renmevex.Ruta("genps", "trama", "trama_factura.pdf")))
             Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Contains("factura.pdf"), "el PDF en pgcOK")
+            ' Otro con el mismo nombre se imprime aunque pgcOK ya tenga uno, y la ventana sigue atendiendo.
+            renmevex.Soltar("factura.pdf", "%PDF-1.4 factura 2")
+            Instancia.Esperar(Function() Trabajos(renmevex, "gswin32c").Count = 2, "el trabajo del segundo PDF")
 
             Instancia.Pestaña(2)
             Instancia.Pulsar("^Directo$")
             Instancia.Esperar(Function() renmevex.Configuracion("MetodoImpresion") = "0", "el método Directo")
             renmevex.Soltar("albaran.pdf", "%PDF-1.4 albaran")
-            Instancia.Esperar(Function() Trabajos(renmevex, "gswin32c").Count = 2, "el trabajo de gsview32")
-            Assert.Contains("programa=gsview32.exe", Trabajos(renmevex, "gswin32c")(1))
-            Assert.Contains("impresora=LaserPrueba", Trabajos(renmevex, "gswin32c")(1))
+            Instancia.Esperar(Function() Trabajos(renmevex, "gswin32c").Count = 3, "el trabajo de gsview32")
+            Assert.Contains("programa=gsview32.exe", Trabajos(renmevex, "gswin32c")(2))
+            Assert.Contains("impresora=LaserPrueba", Trabajos(renmevex, "gswin32c")(2))
 
             ' Adobe Reader (RutaAdobe) se arranca desde la carpeta de RenmeVex con /t.
             Instancia.Pulsar("^Adobe$")

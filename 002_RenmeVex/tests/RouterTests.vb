@@ -80,6 +80,16 @@ Public Class RouterTests
     End Sub
 
     <Fact>
+    Public Sub UnPendienteSinFilaEnElHistorialSeReintentaConLaSuya()
+        Using renmevex = ConRouter("Reintentos", "3")
+            File.WriteAllText(renmevex.Ruta("pgcKO", "20261215110000-10.20.30.5-A(00).pgc"), "PGC" & vbLf & "10.20.30.5 1,1" & vbLf)
+            Soltar(renmevex, "20261215120000_nuevo.pgc", "10.20.30.6 2,2")
+            Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Length = 2, "el nuevo y el pendiente en pgcOK")
+            Instancia.Esperar(Function() Verdes(renmevex) = 2, "una fila verde por envío")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LosReintentosSeDetienenEnElMaximo()
         Using renmevex = ConRouter("Reintentos", "2")
             Soltar(renmevex, "20261215120000_siempre.pgc", "10.20.30.5 1,1 FALLAR9")

@@ -16,6 +16,9 @@ Namespace Global.Microsoft.Office.Interop.Word
     <ComVisible(True), ProgId("Word.Application")>
     Public Class Application
         Public ReadOnly Property Documents As New Documents
+
+        Public Sub Quit()
+        End Sub
     End Class
 
     Public Class Documents
