@@ -152,5 +152,20 @@ namespace GetStrokes.Tests
                 Assert.Equal(2, ejecucion.Destino().Length);
             }
         }
+
+        [Fact]
+        public void UnBoligrafoQueSeConectaDuranteOtraDescargaNoCambiaSusNombres()
+        {
+            using (var ejecucion = new Ejecucion())
+            {
+                ejecucion.Arrancar("\"" + ejecucion.Ruta("destino") + "\"");
+                Ejecucion.Esperar(() => ejecucion.Log().Contains("Carpeta de destino"), "el inicio");
+                ejecucion.Conectar("PEN-5", Enumerable.Range(0, 3000).Select(n => ("p" + n + ".pgc", Pgc)).ToArray());
+                Ejecucion.Esperar(() => ejecucion.Log().Contains("Trazos guardados"), "la descarga de PEN-5");
+                ejecucion.Conectar("PEN-6", ("b.pgc", Pgc));
+                Ejecucion.Esperar(() => ejecucion.Destino().Length == 3001, "los trazos de los dos bolígrafos", 120);
+                Assert.Equal(3000, ejecucion.Destino().Count(n => n.StartsWith("PEN-5-")));
+            }
+        }
     }
 }

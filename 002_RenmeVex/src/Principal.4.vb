@@ -85,7 +85,7 @@ Partial Public Class Principal
                     PSImprimirPDF.StartInfo.UseShellExecute = False
                     PSImprimirPDF.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
                     PSImprimirPDF.StartInfo.FileName = txtURLImpresion.Text
-                    PSImprimirPDF.StartInfo.Arguments = """" & ImageFile.FullName & """"
+                    PSImprimirPDF.StartInfo.Arguments = """" & e.FullPath & """"
                     PSImprimirPDF.StartInfo.RedirectStandardError = False
                     PSImprimirPDF.StartInfo.RedirectStandardOutput = False
                     PSImprimirPDF.StartInfo.UseShellExecute = False
@@ -118,7 +118,7 @@ Partial Public Class Principal
                         If File.Exists(ficheroTrama) Then
                             lblProgreso.Text = "Fichero con trama generado"
                             impresion(ficheroTrama, 0, 0)
-                            While Not MoverAOK(ImageFile.FullName) And System.IO.File.Exists(ImageFile.FullName)
+                            While Not MoverAOK(e.FullPath) And System.IO.File.Exists(e.FullPath)
                                 Threading.Thread.Sleep(1000)
                             End While
                         Else
@@ -127,7 +127,7 @@ Partial Public Class Principal
 
                         'Borramos el documento original
                         Try
-                            File.Delete(ImageFile.FullName)
+                            File.Delete(e.FullPath)
                         Catch ex As Exception
                         End Try
                     End If

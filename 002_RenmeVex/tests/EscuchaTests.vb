@@ -64,6 +64,13 @@ Public Class EscuchaTests
             Assert.Equal({"20261215120000_roto.pgc"}, renmevex.Ficheros("pgcKO"))
             Assert.Contains("PGC defectuoso", renmevex.Log())
             Assert.Empty(renmevex.Ficheros("pgcSplitter"))
+
+            ' Uno cuyas partes no se pueden escribir (nombre de menos de 14 letras) se queda donde está.
+            renmevex.Soltar("corto.pgc", "PGC" & vbLf & "10.20.30.5 1,1" & vbLf)
+            Instancia.Pulsar("^OK$")
+            Instancia.Esperar(Function() renmevex.Log().Contains("corto.pgc Error splitPGC"), "el error al partir")
+            Assert.Equal({"corto.pgc"}, renmevex.Ficheros("tmp"))
+            Assert.Empty(renmevex.Ficheros("pgcOriginal"))
         End Using
     End Sub
 

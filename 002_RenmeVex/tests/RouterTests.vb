@@ -143,6 +143,12 @@ Public Class RouterTests
             Assert.Equal("JPEGFOTO", Instancia.Leer(renmevex.Ruta("router", "recibido2.jpg")))
             Instancia.Esperar(Function() Verdes(renmevex) = 1, "la fila verde")
             Assert.StartsWith("000Confirmado", renmevex.Historial()(0).Element("RespuestaCompleta").Value)
+
+            ' Cada subida cierra sus respuestas, así que la conexión queda libre para la siguiente.
+            Soltar(renmevex, "20261215120000_foto2.pgc", "10.20.30.6 1,1 FOTO")
+            Instancia.Responder("File name:", "type --delay 20 " & renmevex.Ruta("foto.jpg"), "key Return")
+            Instancia.Responder("Iteraci", "key Return")
+            Instancia.Esperar(Function() renmevex.Ficheros("pgcOK").Length = 2, "el segundo envío con foto")
         End Using
     End Sub
 
