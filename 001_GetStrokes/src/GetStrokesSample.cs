@@ -54,8 +54,8 @@ namespace GetStrokes
         private static bool borrarSTF2 = true;
 
         /// <summary>
-        /// Held while _currentPen is in use, so a pen that connects or disconnects, or the
-        /// periodic check, waits until the current pen's work is done.
+        /// Se toma mientras se usa _currentPen: un bolígrafo que se conecta o se desconecta, o la
+        /// comprobación periódica, espera a que termine lo del bolígrafo actual.
         /// </summary>
         private static readonly object bloqueoBoligrafo = new object();
 

@@ -88,7 +88,7 @@ Partial Public Class Principal
 
                         ' The book counts as copied when bookscopiado holds it whole, not as a part
                         ' of a longer address.
-                        Dim bCopiado As Boolean = System.Text.RegularExpressions.Regex.IsMatch(My.Settings.bookscopiado, "(?<![\d.])" & System.Text.RegularExpressions.Regex.Escape(nombreBook) & "(?![\d.])")
+                        Dim bCopiado As Boolean = Regex.IsMatch(My.Settings.bookscopiado, "(?<![\d.])" & Regex.Escape(nombreBook) & "(?![\d.])")
                         If bCopiado Then
                             lstLibrosASacar.Add(LibroActual)
                             bSacar = True
@@ -253,8 +253,8 @@ Partial Public Class Principal
         Catch ex As Exception
             EscribirLogFicheros(FileName, "Error splitPGC: ")
             EscribirLogFicheros(ex.Message, "Excepcion ")
-            ' The whole original is sent only when no licence went out on its own. A copy is
-            ' sent, so the caller still moves the original to pgcOriginal.
+            ' El original entero solo se envía si no salió ninguna licencia por separado. Se envía
+            ' una copia, para que SplitPGC siga moviendo el original a pgcOriginal.
             If iEncolados = 0 Then
                 Dim infoGeneral As New FileInfo(FileName)
                 System.IO.File.Copy(FileName, PathAplicacion & "pgcSplitter\" & infoGeneral.Name)
@@ -422,7 +422,7 @@ Partial Public Class Principal
     End Sub
 
     ''' <summary>
-    ''' Shows another icon in the notification area and releases the one it replaces.
+    ''' Pone otro icono en el área de notificación y libera el que sustituye.
     ''' </summary>
     Private Sub CambiarIcono(ByVal fichero As String)
         Dim iconoAnterior As System.Drawing.Icon = oNotifyIcon.Icon

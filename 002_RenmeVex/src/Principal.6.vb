@@ -38,7 +38,7 @@ Partial Public Class Principal
                         drFila = aLinEnvio
                     End If
                 Next
-                ' A retry whose row is no longer in the history gets a new row.
+                ' Un reintento cuya fila ya no está en el historial recibe una fila nueva.
                 If drFila Is Nothing Then Reintento = False
             End If
             If Not Reintento Then
