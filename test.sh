@@ -14,11 +14,11 @@ fi
 export MONO_IOMAP=all
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
-for pruebas in 002_RenmeVex/tests/bin/Debug/RenmeVex.Tests.dll 001_GetStrokes/tests/bin/Debug/GetStrokes.Tests.dll; do
+for pruebas in RenmeVex/tests/bin/Debug/RenmeVex.Tests.dll GetStrokes/tests/bin/Debug/GetStrokes.Tests.dll; do
   [ -f "$pruebas" ] || continue
   mono "$runner" "$pruebas" -xml "${pruebas%.dll}.xml" || status=1
 done
-python3 - 001_GetStrokes/tests/bin/Debug/*.xml 002_RenmeVex/tests/bin/Debug/*.xml <<'PY'
+python3 - GetStrokes/tests/bin/Debug/*.xml RenmeVex/tests/bin/Debug/*.xml <<'PY'
 import sys, xml.etree.ElementTree as ET, os
 total = failed = skipped = 0
 for f in sys.argv[1:]:
