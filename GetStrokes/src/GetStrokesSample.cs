@@ -44,8 +44,6 @@ namespace GetStrokes
         /// </summary>
         private static bool _updateInfoResult;
 
-        private static int i = 0;
-
         private static string Directorio;
 
         /// <summary>
@@ -140,7 +138,7 @@ namespace GetStrokes
 
                 // "noborrar" may appear in any position to keep the original STF2 files after
                 // conversion.
-                for (i = 0; i < args.Length; i++)
+                for (int i = 0; i < args.Length; i++)
                 {
                     if (String.Compare(args[i], "noborrar") == 0)
                     {
@@ -177,7 +175,7 @@ namespace GetStrokes
                     existingPens = penManager.EnumeratePens();
                     string token = string.Empty;
 
-                    for (i = 0; i < existingPens.Length; i++)
+                    for (int i = 0; i < existingPens.Length; i++)
                     {
                         lock (bloqueoBoligrafo)
                         {
@@ -240,7 +238,7 @@ namespace GetStrokes
                                 string token = string.Empty;
 
                                 // This leaves _currentPen set to the last enumerated pen.
-                                for (i = 0; i < existingPens.Length; i++)
+                                for (int i = 0; i < existingPens.Length; i++)
                                 {
                                     _currentPen = existingPens[i];
                                     UpdatePenInfo();
@@ -465,7 +463,7 @@ namespace GetStrokes
             }
             catch (Exception ex)
             {
-                ShowError(ex.Message.ToString(), ex);                
+                ShowError(ex.Message, ex);                
             }
         }
         #endregion
@@ -486,7 +484,6 @@ namespace GetStrokes
             }
 
             string fileName = string.Empty;
-            int i = 0;
 
             foreach (IPenData penData in penStrokes)
             {
@@ -494,14 +491,14 @@ namespace GetStrokes
                 // Check if processing is needed for this file type
                 try
                 {
-                    int temp = (int) penData.GetDataType();
+                    int tipo = (int) penData.GetDataType();
                     // Construct a filename. The file ending is dependent on the file type; a type
                     // beyond the known endings takes the last one.
-                    fileName = Directorio + "\\" + _currentPen.GetId() + "-" + DateTime.Now.Ticks + FileEndings[Math.Min(temp, FileEndings.Length - 1)];
+                    fileName = Directorio + "\\" + _currentPen.GetId() + "-" + DateTime.Now.Ticks + FileEndings[Math.Min(tipo, FileEndings.Length - 1)];
 
                     // The last ending, ".stf2cifrado", and any type beyond it hold encrypted data,
                     // which is copied as it is.
-                    if (temp >= FileEndings.Length - 1)
+                    if (tipo >= FileEndings.Length - 1)
                     {
                         escribirLog("DATOS CIFRADOS..");
                         // Guardamos los datos cifrados en un fichero
@@ -523,7 +520,7 @@ namespace GetStrokes
 
                         // Type 2 maps to ".stf2", so only STF2 files are converted to PGC; other
                         // types are kept as saved.
-                        if (temp == 2) { convertirPGC(fileName); }
+                        if (tipo == 2) { convertirPGC(fileName); }
                     }
 
                     // If you want to save the strokes into individual files you need to individual filenames for each of them.
@@ -533,9 +530,8 @@ namespace GetStrokes
                     // The original exception is wrapped into a message only, so its type and stack
                     // trace are lost. The first failure also stops the loop for the remaining
                     // items.
-                    throw new System.Exception("Error saving strokes to file: " + fileName + "." + e.Message.ToString());
+                    throw new System.Exception("Error saving strokes to file: " + fileName + "." + e.Message);
                 }
-                i++;
             }
         }
 
@@ -606,7 +602,7 @@ namespace GetStrokes
             }
             catch (Exception ex)
             {
-                escribirLog("Error al establecer la hora del bolígrafo: " + ex.Message.ToString());
+                escribirLog("Error al establecer la hora del bolígrafo: " + ex.Message);
             }
                     }
 

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Security.Cryptography
-Imports WSJustificante
 Imports System.Web
 
 

@@ -1,5 +1,4 @@
 Imports System.Data.OleDb
-Imports xcrypt.xcrypt
 
 Imports Microsoft.Office.Interop.Word
 

@@ -55,11 +55,11 @@ Partial Public Class Principal
             drFila("FechaEnvio") = Format(Now(), "dd/MM/yyyy HH:mm:ss")
             drFila("RespuestaCompleta") = respuesta & vbNewLine & "Fichero: " & fiNombre.Name & vbNewLine & "URL:" & My.Settings.URL
             drFila("EnvioOK") = False
-            If respuesta.ToString.StartsWith("000") Then
+            If respuesta.StartsWith("000") Then
                 respuesta = respuesta.Substring(3)
                 respuesta = "Enviado Correctamente " & respuesta
                 drFila("EnvioOK") = True
-            ElseIf respuesta.ToString.StartsWith("002") Then
+            ElseIf respuesta.StartsWith("002") Then
                 drFila("EnvioOK") = True
                 Dim oUriRespuesta As Uri = Nothing
                 ' The address is taken from the first "http" onward. Only absolute http or https
@@ -76,7 +76,7 @@ Partial Public Class Principal
             End If
             ' Replies that began with 000 or 002 now start with "Enviado", so only a raw 001 reply
             ' reaches this branch.
-            If respuesta.ToString.StartsWith("001") Then
+            If respuesta.StartsWith("001") Then
                 drFila("EnvioOK") = False
                 'Almacenar el numero de reintentos
                 Try
@@ -105,7 +105,7 @@ Partial Public Class Principal
 
                 respuesta = "Envío pendiente"
             End If
-            If respuesta.ToString.StartsWith("003") Then
+            If respuesta.StartsWith("003") Then
                 drFila("EnvioOK") = True
 
                 respuesta = respuesta.Substring(3)
@@ -204,8 +204,8 @@ Partial Public Class Principal
     ''' </summary>
     Private Sub backgroundWorker2_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
         Try
-            If Not String.Compare(iteracion_foto, String.Empty) = 0 Then
-                Dim retorno As String = enviarFoto(iteracion_foto)
+            If Not String.Compare(urlInteraccionFoto, String.Empty) = 0 Then
+                Dim retorno As String = enviarFoto(urlInteraccionFoto)
                 ActualizarFormularioEnviado(retorno, elementoAfectado)
             End If
             If e.Cancelled = True Then
@@ -236,15 +236,12 @@ Partial Public Class Principal
         Dim oRequest As HttpWebRequest
         Dim oStream As Stream
         Dim oResponse As WebResponse
-        Dim cDominio As String
-        Dim cUsuario As String
         Dim oProxy As WebProxy
-        Dim cUrlIteracion As String
+        Dim cUrlInteraccion As String
         Dim bConfirmacion As Boolean
         Dim iCabecera As Integer
         Dim cInstruccion As String
         Dim cMensaje As String
-        Dim bIteracion As Boolean
         Dim bFoto As Boolean
         Dim oEncoding As System.Text.Encoding
         Dim oReader As StreamReader
@@ -272,8 +269,6 @@ Partial Public Class Principal
                 EscribirLogFicheros(cFichero, "ENVIANDO")
                 ActualizarFormularioEnviando(cFichero)
                 aBytes = File.ReadAllBytes(cFichero)
-                cUsuario = Environment.UserName
-                cDominio = Environment.UserDomainName
                 ' This callback is process-wide and accepts a certificate only when there are no
                 ' SSL policy errors.
                 ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(Function(origen, certificado, cadena, errores) errores = System.Net.Security.SslPolicyErrors.None)
@@ -316,8 +311,7 @@ Partial Public Class Principal
                     ' NO, and parses that reply in turn. The loop ends on the first reply without
                     ' CONFIRMATION.
                     Do
-                        bIteracion = False
-                        cUrlIteracion = String.Empty
+                        cUrlInteraccion = String.Empty
                         cInstruccion = String.Empty
                         bConfirmacion = False
                         bFoto = False
@@ -326,10 +320,10 @@ Partial Public Class Principal
                         For iCabecera = 0 To oResponse.Headers.Count - 1
                             EscribirLogFicheros("", "Cabecera " & oResponse.Headers.Keys(iCabecera).ToString & " " & oResponse.Headers(iCabecera))
                             If String.Compare(oResponse.Headers.Keys(iCabecera).ToString, "Router-Interaction-BaseURL") = 0 Then
-                                cUrlIteracion = oResponse.Headers(iCabecera)
+                                cUrlInteraccion = oResponse.Headers(iCabecera)
                             End If
                             If String.Compare(oResponse.Headers.Keys(iCabecera).ToString, "Router-Interaction-Actions") = 0 Then
-                                cUrlIteracion &= oResponse.Headers(iCabecera)
+                                cUrlInteraccion &= oResponse.Headers(iCabecera)
                             End If
                             If String.Compare(oResponse.Headers.Keys(iCabecera).ToString, "Router-Commit-Message") = 0 Then
                                 cMensaje &= oResponse.Headers(iCabecera)
@@ -349,11 +343,11 @@ Partial Public Class Principal
                         Next
                         If bConfirmacion Then
                             If MessageBox.Show(cInstruccion, "Iteración", MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                                cUrlIteracion &= "&VALUE=YES"
+                                cUrlInteraccion &= "&VALUE=YES"
                             Else
-                                cUrlIteracion &= "&VALUE=NO"
+                                cUrlInteraccion &= "&VALUE=NO"
                             End If
-                            oRequest = CType(WebRequest.Create(cUrlIteracion), HttpWebRequest)
+                            oRequest = CType(WebRequest.Create(cUrlInteraccion), HttpWebRequest)
                             If Not String.Compare(txtUrlProxy.Text, String.Empty) = 0 Then
                                 oProxyConfirmacion = New WebProxy
                                 oProxyConfirmacion.Address = New Uri(txtUrlProxy.Text)
@@ -385,11 +379,11 @@ Partial Public Class Principal
                     ' RunWorkerCompleted sends the photo and records the result under
                     ' elementoAfectado. Files still queued stay in miCola.
                     If bFoto Then
-                        iteracion_foto = cUrlIteracion
+                        urlInteraccionFoto = cUrlInteraccion
                         elementoAfectado = cFichero
                         Exit While
                     End If
-                    iteracion_foto = ""
+                    urlInteraccionFoto = ""
                 Catch ex As Exception
                     ' Failures while getting or confirming the reply become code 001, so the file
                     ' is kept as pending. Failures before this point, such as reading the file or

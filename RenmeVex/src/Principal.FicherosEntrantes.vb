@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 Imports System.Net
 Imports System.Drawing.Printing
 Imports System.Text
-Imports XCrypt.XCrypt
 
 Partial Public Class Principal
     Inherits System.Windows.Forms.Form
@@ -37,28 +36,28 @@ Partial Public Class Principal
                 End If
             End If
 
-            Dim ficheroWordAnonimizado As String = String.Empty
-            Dim ImageFile As New System.IO.FileInfo(e.FullPath)
+            Dim ficheroPdfConvertido As String = String.Empty
+            Dim ficheroEntrante As New System.IO.FileInfo(e.FullPath)
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".docx") = 0 _
-            Or String.Compare(ImageFile.Extension.ToLower(), ".doc") = 0 _
-            Or String.Compare(ImageFile.Extension.ToLower(), ".rtf") = 0 Then
-                If ImageFile.Name.StartsWith("~$") Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".docx") = 0 _
+            Or String.Compare(ficheroEntrante.Extension.ToLower(), ".doc") = 0 _
+            Or String.Compare(ficheroEntrante.Extension.ToLower(), ".rtf") = 0 Then
+                If ficheroEntrante.Name.StartsWith("~$") Then
                     'Posible fichero temporal de word
                     EscribirLogFicheros("FICHERO TEMPORAL DETECTADO, SERÁ IGNORADO", e.FullPath)
                 Else
                     EscribirLogFicheros("FICHERO WORD DETECTADO", e.FullPath)
-                    ficheroWordAnonimizado = ImageFile.DirectoryName & "\" & ImageFile.Name.Replace(ImageFile.Extension, ".pdf")
+                    ficheroPdfConvertido = ficheroEntrante.DirectoryName & "\" & ficheroEntrante.Name.Replace(ficheroEntrante.Extension, ".pdf")
 
                     'Convertir en pdf
                     Try
-                        WordToPdf(ImageFile.FullName, ficheroWordAnonimizado)
+                        WordToPdf(ficheroEntrante.FullName, ficheroPdfConvertido)
 
                         'Si el fichero fue convertido, lo borramos
-                        If File.Exists(ficheroWordAnonimizado) Then
-                            EscribirLogFicheros("FICHERO PDF CONVERTIDO", ficheroWordAnonimizado)
+                        If File.Exists(ficheroPdfConvertido) Then
+                            EscribirLogFicheros("FICHERO PDF CONVERTIDO", ficheroPdfConvertido)
                             File.Delete(e.FullPath)
-                            ImageFile = New System.IO.FileInfo(ficheroWordAnonimizado)
+                            ficheroEntrante = New System.IO.FileInfo(ficheroPdfConvertido)
                         Else
                             EscribirLogFicheros("NO SE PUDO CONVERTIR A PDF, NO BORRAMOS WORD", "")
                         End If
@@ -69,12 +68,12 @@ Partial Public Class Principal
                 End If
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".pdf") = 0 Then
-                EscribirLogFicheros("FICHERO PDF DETECTADO ", ImageFile.FullName)
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".pdf") = 0 Then
+                EscribirLogFicheros("FICHERO PDF DETECTADO ", ficheroEntrante.FullName)
 
                 If txtURLImpresion.Text.StartsWith("http") Then
-                    miColaPDF.Enqueue(ImageFile.FullName)
-                    EscribirLogFicheros("FICHERO PDF EN COLA ", ImageFile.FullName)
+                    miColaPDF.Enqueue(ficheroEntrante.FullName)
+                    EscribirLogFicheros("FICHERO PDF EN COLA ", ficheroEntrante.FullName)
                     If Not buclePDF Then
                         lanzarimprimirPDF()
                     End If
@@ -112,7 +111,7 @@ Partial Public Class Principal
                         PSImprimirPDF.Close()
 
                         'Definimos el nombre del fichero que debe ser generado por el genps que lanzado anteriormente
-                        Dim ficheroTrama As String = txtURLImpresion.Text.Replace("genps.exe", "\trama\trama_" & ImageFile.Name)
+                        Dim ficheroTrama As String = txtURLImpresion.Text.Replace("genps.exe", "\trama\trama_" & ficheroEntrante.Name)
 
                         'Si el fichero con trama existe, no hemos tenido problemas con el genps, lo imprimimos
                         If File.Exists(ficheroTrama) Then
@@ -136,7 +135,7 @@ Partial Public Class Principal
 
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".txt") = 0 Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".txt") = 0 Then
                 WebBrowser1.Navigate(My.Settings.URLImpresion _
                                      & "?txt=1" _
                                      & "&idpuesto=" & My.Settings.IDPuesto, "", File.ReadAllBytes(e.FullPath), "Content-Type: multipart/form-data")
@@ -146,10 +145,10 @@ Partial Public Class Principal
                 File.Delete(e.FullPath)
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".wacom") = 0 Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".wacom") = 0 Then
                 EscribirLogFicheros("FICHERO WACOM DETECTADO", e.FullPath)
-                Dim nuevoNombreOrigen As String = Path.Combine(ImageFile.DirectoryName, ImageFile.Name.ToLower().Replace(".wacom", Date.Now.Ticks & ".wacom"))
-                System.IO.File.Move(e.FullPath.ToString(), nuevoNombreOrigen)
+                Dim nuevoNombreOrigen As String = Path.Combine(ficheroEntrante.DirectoryName, ficheroEntrante.Name.ToLower().Replace(".wacom", Date.Now.Ticks & ".wacom"))
+                System.IO.File.Move(e.FullPath, nuevoNombreOrigen)
 
                 ActualizarFormularioEnviando(nuevoNombreOrigen)
 
@@ -178,23 +177,23 @@ Partial Public Class Principal
                         enviarWacom(ficheroTrazos)
                     End If
                 Catch ex As Exception
-                    EscribirLogFicheros("", ex.Message.ToString)
+                    EscribirLogFicheros("", ex.Message)
                 End Try
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".stf2cifrado") = 0 Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".stf2cifrado") = 0 Then
                 Try
-                    miCola.Enqueue(ImageFile.FullName)
-                    EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt") & " " & ImageFile.FullName, "FICHERO EN COLA PARA SER ENVIADO")
+                    miCola.Enqueue(ficheroEntrante.FullName)
+                    EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt") & " " & ficheroEntrante.FullName, "FICHERO EN COLA PARA SER ENVIADO")
 
                     productor()
 
                 Catch ex As Exception
-                    EscribirLogFicheros("STF2 procesado incorrectamente " & ImageFile.FullName, ex.Message)
+                    EscribirLogFicheros("STF2 procesado incorrectamente " & ficheroEntrante.FullName, ex.Message)
                 End Try
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".stf2") = 0 Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".stf2") = 0 Then
                 If Not String.Compare(My.Settings.VisorTrazos, String.Empty) = 0 Then
 
                     Dim PSVisorTrazos As New Process()
@@ -223,18 +222,18 @@ Partial Public Class Principal
 
                     PSVisorTrazos.Close()
                 Else
-                    SyncLock STF2conversion
-                        Using stf2 As System.IO.FileStream = File.Open(ImageFile.FullName, IO.FileMode.Open)
+                    SyncLock BloqueoSTF2
+                        Using stf2 As System.IO.FileStream = File.Open(ficheroEntrante.FullName, IO.FileMode.Open)
                             Dim ms As System.IO.MemoryStream = Anoto.Live.InkConverter.InkConverter.ConvertStfToPgc11(stf2, Anoto.Live.Ink.ConversionOptions.ConvertAllStrokes, "Anoto Live Pen 2")
 
                             If ms.Length = 0 Then
                                 EscribirLogFicheros("FSWSplit_Created", " Conversión a PGC No strokes en el fichero stf file")
                             Else
-                                Dim fs2 As New System.IO.FileStream(ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"), IO.FileMode.Create)
+                                Dim fs2 As New System.IO.FileStream(ficheroEntrante.FullName.Replace(ficheroEntrante.Extension, "converted.pgc"), IO.FileMode.Create)
                                 'move to BOF to enable copy of the bytes from Start of the stream:
                                 ms.Position = 0
                                 ms.CopyTo(fs2)
-                                EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ImageFile.FullName.Replace(ImageFile.Extension, "converted.pgc"))
+                                EscribirLogFicheros("FSWSplit_Created", "Conversión a pgc realizada " & ficheroEntrante.FullName.Replace(ficheroEntrante.Extension, "converted.pgc"))
                                 'close the memorystream:
                                 stf2.Close()
                                 fs2.Close()
@@ -245,7 +244,7 @@ Partial Public Class Principal
                 End If
             End If
 
-            If String.Compare(ImageFile.Extension.ToLower(), ".pgc") = 0 Then
+            If String.Compare(ficheroEntrante.Extension.ToLower(), ".pgc") = 0 Then
                 If (chkVisorTrazos.Checked = False) Then
                     SplitPGC(e.FullPath)
                 Else
@@ -323,8 +322,6 @@ Partial Public Class Principal
         'leemos el .pdf.p7s binario para pasar de string a byteArray
         Dim ficheroLeido() As Byte = File.ReadAllBytes(ficheroOrigen)
 
-        Dim user As String = Environment.UserName
-        Dim domain As String = Environment.UserDomainName
 
         'mostramos en el formulario el estado actual
         mostrarTextoCertificado("Enviando fichero firmado..")
@@ -370,7 +367,7 @@ Partial Public Class Principal
         Dim Respuesta As String
         Respuesta = reader.ReadToEnd()
 
-        If Respuesta.ToString().StartsWith("002") Then
+        If Respuesta.StartsWith("002") Then
             If Respuesta.ToLower.Contains("http") Then
                 System.Diagnostics.Process.Start(Respuesta.Substring(Respuesta.ToLower.IndexOf("http")))
                 Respuesta = "Enviado Correctamente. Pulse para visualizar"
@@ -404,12 +401,10 @@ Partial Public Class Principal
         Dim contentheader As String
 
         Try
-            Dim user As String = Environment.UserName
-            Dim domain As String = Environment.UserDomainName
 
 
-            If (String.Compare(auxWacomURL, String.Empty) <> 0) Then
-                Dim request As Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(auxWacomURL & "?wacom=1" _
+            If (String.Compare(urlEnviarWacom, String.Empty) <> 0) Then
+                Dim request As Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(urlEnviarWacom & "?wacom=1" _
                                                                                             & "&idpuesto=" & My.Settings.IDPuesto), HttpWebRequest)
 
                 ' If the proxy details has been filled in on the config screen
@@ -488,7 +483,7 @@ Partial Public Class Principal
                 Respuesta = reader.ReadToEnd()
                 ActualizarFormularioEnviado(Respuesta, ficheroOrigen, False)
 
-                If Respuesta.ToString().StartsWith("002") Or Respuesta.ToString().StartsWith("000") Then
+                If Respuesta.StartsWith("002") Or Respuesta.StartsWith("000") Then
                     correcto = True
                 End If
 
@@ -542,12 +537,10 @@ Partial Public Class Principal
         Dim Respuesta As String
 
         Try
-            Dim user As String = Environment.UserName
-            Dim domain As String = Environment.UserDomainName
 
 
-            If (String.Compare(auxWacomURL, String.Empty) <> 0) Then
-                Dim request As Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(auxWacomURL & "?wacom=1" _
+            If (String.Compare(urlEnviarWacom, String.Empty) <> 0) Then
+                Dim request As Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(urlEnviarWacom & "?wacom=1" _
                                                                                             & "&idpuesto=" & My.Settings.IDPuesto), HttpWebRequest)
 
                 ' If the proxy details has been filled in on the config screen
@@ -588,7 +581,7 @@ Partial Public Class Principal
                 Respuesta = reader.ReadToEnd()
                 ActualizarFormularioEnviado(Respuesta, ficheroOrigen, False)
 
-                If Respuesta.ToString().StartsWith("002") Or Respuesta.ToString().StartsWith("000") Then
+                If Respuesta.StartsWith("002") Or Respuesta.StartsWith("000") Then
                     correcto = True
                 End If
 
@@ -623,23 +616,23 @@ Partial Public Class Principal
             Dim filepdf As FileInfo
             filepdf = New FileInfo(ficheroQueLeer)
 
-            Dim exception As Boolean
+            Dim copiado As Boolean
             Dim intentos As Integer = 0
-            exception = False
+            copiado = False
 
             Dim nombreFichero As String = PathAplicacion & "pgcOK\" & filepdf.Name
 
             Do
                 Try
                     filepdf.CopyTo(nombreFichero)
-                    exception = True
+                    copiado = True
                 Catch ex As Exception
                     intentos = intentos + 1
                     Threading.Thread.Sleep(2000)
                     System.IO.File.Delete(nombreFichero)
                     EscribirLogFicheros(nombreFichero, "No se ha podido copiar intento " & intentos)
                 End Try
-            Loop Until exception = True Or intentos >= 30
+            Loop Until copiado = True Or intentos >= 30
 
             EscribirLogFicheros(nombreFichero, "Fichero Copiado")
 
@@ -665,14 +658,14 @@ Partial Public Class Principal
             buclePDF = False
         End If
     End Sub
-    Private Function MoverAOK(File As String) As Boolean
+    Private Function MoverAOK(fichero As String) As Boolean
         Try
-            Dim ImageFile As New System.IO.FileInfo(File)
-            Dim nombreFichero As String = PathAplicacion & "pgcOK\" & ImageFile.Name
-            System.IO.File.Move(File, nombreFichero)
+            Dim infoFichero As New System.IO.FileInfo(fichero)
+            Dim nombreFichero As String = PathAplicacion & "pgcOK\" & infoFichero.Name
+            System.IO.File.Move(fichero, nombreFichero)
             Return True
         Catch ex As IOException
-            System.IO.File.Delete(File)
+            System.IO.File.Delete(fichero)
             Return False
         End Try
     End Function

@@ -10,8 +10,6 @@ Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Security.Cryptography.Pkcs
-Imports SignLib.SignLib
-Imports XCrypt.KeyStore
 Imports System.ComponentModel
 Imports System.Configuration
 
@@ -43,7 +41,7 @@ Partial Public Class Principal
         btnSeleccionarPDF.AllowDrop = True
         ' The list is taken before settings are read and includes this process. A length above 1
         ' means another process with the same product name is running.
-        Dim pProcesos() As Process = Process.GetProcessesByName(Application.ProductName.ToString())
+        Dim pProcesos() As Process = Process.GetProcessesByName(Application.ProductName)
         EscribirLogFicheros("Recuperando procesos", "Informacion")
         ' True while the controls are being filled from settings. It is cleared just before the
         ' watchers are configured.
@@ -111,7 +109,7 @@ Partial Public Class Principal
         txtUrlEnvio.Text = My.Settings.URL
         txtURLWacom.Text = My.Settings.URLWacom
         If Not String.Compare(My.Settings.URLWacom, String.Empty) = 0 Then
-            auxWacomURL = My.Settings.URLWacom.Substring(0, My.Settings.URLWacom.LastIndexOf("/")) & "/enviarwacom.aspx"
+            urlEnviarWacom = My.Settings.URLWacom.Substring(0, My.Settings.URLWacom.LastIndexOf("/")) & "/enviarwacom.aspx"
         End If
         txtURLImpresion.Text = My.Settings.URLImpresion
         txtIDPuesto.Text = My.Settings.IDPuesto
@@ -347,7 +345,7 @@ Partial Public Class Principal
                 Dim Comillas As Char = Chr(34)
                 ' The argument is the listening path in double quotes; "\" before the closing quote
                 ' keeps the path's final backslash.
-                Proc.StartInfo.Arguments = Chr(34) & txtRutaEscucha.Text & "\" & Chr(34)
+                Proc.StartInfo.Arguments = Comillas & txtRutaEscucha.Text & "\" & Comillas
                 ' A non-empty VisorTrazos adds "noborrar" after the path argument.
                 If Not String.Compare(My.Settings.VisorTrazos, String.Empty) = 0 Then
                     Proc.StartInfo.Arguments = Proc.StartInfo.Arguments & " noborrar"

@@ -42,7 +42,6 @@ Partial Public Class Principal
         SyncLock BloqueoSplitter
             EscribirLogFicheros(FileName, "DESPUES DE SYNCLOCK")
             Dim LibroActual As String
-            Dim RestoLibros As String = ""
 
             Try
                 EscribirLogFicheros(FileName, "ANTES ANOTOUTILITY")
@@ -67,7 +66,6 @@ Partial Public Class Principal
                 Dim lstLibrosASacar As New List(Of String)
                 Dim bBorrador As Boolean = False
                 Dim bSacar As Boolean = False
-                Dim iContador As Int32 = 0
 
                 For i As Integer = 0 To oFazLibros.Length - 1
 
@@ -101,9 +99,9 @@ Partial Public Class Principal
                         If Not bCopiado Then
 
                             Try
-                                Dim outoutPGC As New Object
+                                Dim outputPGC As Object
                                 EscribirLogFicheros(FileName, "ANTES DE PARTIR")
-                                outoutPGC = Splitter.Save(LibroActual)
+                                outputPGC = Splitter.Save(LibroActual)
                                 Dim _FileNew As AnotoUtility.File = CreateObject("AnotoUtility.File")
                                 Dim Nombre As String
                                 Nombre = Guid.NewGuid.ToString().ToUpper()
@@ -111,7 +109,7 @@ Partial Public Class Principal
                                 ' shorter name throws here and ends up in the MsgBox below, and the
                                 ' file stays where it is.
                                 Dim NewFile As String = PathAplicacion & "pgcSplitter\" & oInfoFichero.Name.Substring(0, 14) & "-" & LibroActual & "-" & Nombre & ".pgc"
-                                _FileNew.Write(NewFile, outoutPGC)
+                                _FileNew.Write(NewFile, outputPGC)
                                 EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt") & " " & NewFile, "GENERADO")
                                 miCola.Enqueue(NewFile)
                                 EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt") & " " & NewFile, "FICHERO EN COLA PARA SER ENVIADO")
@@ -131,7 +129,7 @@ Partial Public Class Principal
                 If bSacar = True And bBorrador = True Then
 
                     Try
-                        Dim GeneratedPGC As New Object
+                        Dim GeneratedPGC As Object
                         GeneratedPGC = Splitter.Save(lstLibrosASacar.ToArray)
                         Dim _FileNew As AnotoUtility.File = CreateObject("AnotoUtility.File")
                         Dim Nombre As String
@@ -177,7 +175,6 @@ Partial Public Class Principal
     ''' holding only copied books into one .pgc per licence.
     ''' </summary>
     Private Sub SplitPGCCopiado(ByVal FileName As String)
-        Dim RestoLibros As String = ""
         Dim iEncolados As Integer = 0
 
         EscribirLogFicheros(Format(Now, "yyyyMMddhhmmssttt"), "ANTES DE SYNCLOCK")
@@ -233,10 +230,7 @@ Partial Public Class Principal
                 Dim outputPGC As Object
                 outputPGC = Splitter.Extract("*.*.*.*#" & I.ToString)
 
-                Dim fichero As String
-                fichero = I.ToString & ".pgc"
                 Dim NombreFichero As String = infoGeneral.Name.Replace(infoGeneral.Extension, "")
-                NombreFichero = NombreFichero.Substring(0, NombreFichero.Length)
 
                 Dim NewFile As String = PathAplicacion & "pgcSplitter\" & Format(Now, "yyyyMMddhhmmssttt") & "_" & I.ToString & "_" & NombreFichero & "-" & I.ToString & ".pgc"
 
@@ -409,14 +403,14 @@ Partial Public Class Principal
     End Sub
 
     Private Sub oTimer_Tick(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles oTimer.Tick
-        If bColor = False Then
+        If iconoVerde = False Then
             CambiarIcono("imagenes\darkgreen.ico")
             Me.Refresh()
-            bColor = True
+            iconoVerde = True
         Else
             CambiarIcono("imagenes\orange.ico")
             Me.Refresh()
-            bColor = False
+            iconoVerde = False
         End If
 
     End Sub

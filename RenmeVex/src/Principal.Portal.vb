@@ -16,7 +16,6 @@ Partial Public Class Principal
         ' The lock object must be assigned before this handler first runs, because SyncLock on
         ' Nothing throws.
         SyncLock DocumentoCompletoCertificado
-            Dim webpage As HtmlDocument = WebBrowserCert.Document
             Dim encontrado As Boolean = False
             Dim i As Integer
             ' Stopping the timer and zeroing the counter marks this page as loaded; navegandoCert
@@ -34,7 +33,7 @@ Partial Public Class Principal
             Dim visible As HtmlElement = WebBrowserCert.Document.GetElementById("Maincontent_lblFirmaVisible")
             Dim estado As HtmlElement = WebBrowserCert.Document.GetElementById("Maincontent_lblLogin")
             Dim estado2 As HtmlElement = WebBrowserCert.Document.GetElementById("Maincontent_lblLogin2")
-            Dim errorbase64 As Boolean = False
+            Dim errorFirma As Boolean = False
             ' When the page carries lblLogin2, it takes precedence over lblLogin as the status.
             If estado2 IsNot Nothing Then
                 estado = estado2
@@ -61,7 +60,7 @@ Partial Public Class Principal
                                 ' One entry per file, separated by "@" and indexed by i. If there
                                 ' are fewer entries than files, matrizPosiciones(i) throws outside
                                 ' any Try and the loop stops.
-                                Dim matrizPosiciones = posFirma.InnerText.ToString.Split("@")
+                                Dim matrizPosiciones = posFirma.InnerText.Split("@")
                                 For Each strfichero In ficheros
                                     encontrado = False
                                     ' FileMode.Create overwrites any existing file with the same
@@ -92,7 +91,7 @@ Partial Public Class Principal
                                         ' Load PDF file.
                                         pdfSignature.LoadPdfDocument(ficheroCertPdf)
 
-                                        EscribirLogFicheros(matrizPosiciones(i).ToString, " Posiciones documento " & (i + 1).ToString)
+                                        EscribirLogFicheros(matrizPosiciones(i), " Posiciones documento " & (i + 1).ToString)
                                         ' Each position entry holds one value (a position number),
                                         ' four values (x;y;width;height on every page) or five
                                         ' (the same plus a page number). For example,
@@ -100,7 +99,7 @@ Partial Public Class Principal
                                         ' page 1 only. Any other count falls back to position 3.
                                         ' An empty entry yields one empty field, and CInt("")
                                         ' throws.
-                                        Dim matriz() As String = matrizPosiciones(i).ToString.Split(";")
+                                        Dim matriz() As String = matrizPosiciones(i).Split(";")
 
 
                                         If matriz.Length = 0 Then
@@ -141,7 +140,7 @@ Partial Public Class Principal
                                         End If
 
                                         encontrado = False
-                                        errorbase64 = False
+                                        errorFirma = False
                                         ' The index in lblCertSelect counts only certificates
                                         ' whose key usage includes DigitalSignature, in store
                                         ' enumeration order. The page must count them the same
@@ -199,18 +198,17 @@ Partial Public Class Principal
                                             ' expression here, at the send and at the delete. All
                                             ' three must stay identical.
                                             File.WriteAllBytes(ficheroCertPdf.Replace(".pdf", "_fdo.pdf"), pdfSignature.ApplyDigitalSignature())
-                                            ficheroCertPdf.Replace("Borramos pdf original", "")
                                             ' The unsigned file is deleted only if writing the
                                             ' signed file succeeded. If that write throws, the
                                             ' unsigned file stays on disk.
                                             File.Delete(ficheroCertPdf)
                                         Catch ex As Exception
                                             EscribirLogFicheros("Error al escribir " & ficheroCertPdf.Replace(".pdf", "_fdo.pdf") & " " & ex.Message, "")
-                                            errorbase64 = True
+                                            errorFirma = True
                                             MsgBox("Error al escribir " & ficheroCertPdf.Replace(".pdf", "_fdo.pdf"))
                                         End Try
 
-                                        If Not errorbase64 Then
+                                        If Not errorFirma Then
 
 
                                             Try
@@ -222,8 +220,8 @@ Partial Public Class Principal
                                                 enviarCertificado(ficheroCertPdf.Replace(".pdf", "_fdo.pdf"), rutaFichero.InnerText.Split(";")(i))
                                                 EscribirLogFicheros("Enviado fichero firmado", "")
                                             Catch ex As Exception
-                                                EscribirLogFicheros(ex.Message.ToString, " ERROR FIRMANDO")
-                                                MsgBox(ex.Message.ToString, vbOKOnly + vbCritical)
+                                                EscribirLogFicheros(ex.Message, " ERROR FIRMANDO")
+                                                MsgBox(ex.Message, vbOKOnly + vbCritical)
 
                                             End Try
 
@@ -267,7 +265,6 @@ Partial Public Class Principal
     End Sub
 
     Private Sub DocumentoCompleto(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles WebBrowser1.DocumentCompleted
-        Dim webpage As HtmlDocument = WebBrowser1.Document
         TimerWEB.Stop()
         contadorWEB = 0
 
@@ -292,7 +289,7 @@ Partial Public Class Principal
                 tumble = CInt(elementoTumble.InnerText)
             End If
         Catch ex As Exception
-            EscribirLogFicheros(ex.Message.ToString, "")
+            EscribirLogFicheros(ex.Message, "")
         End Try
 
         If elementoFinalizado IsNot Nothing Then
@@ -331,7 +328,7 @@ Partial Public Class Principal
 
                     ' Clearing this flag makes the next Navigating show "Conectando" instead of
                     ' "Generando" and leave oTimer stopped.
-                    stadoimpresion = False
+                    estadoImpresion = False
                     Me.WebBrowser1.Url = New Uri(My.Settings.URLImpresion & "?idpuesto=" & My.Settings.IDPuesto & "&metodoimpresion=" & My.Settings.MetodoImpresion)
                     WebBrowser1.Visible = True
                     oTimer.Stop()
@@ -517,9 +514,9 @@ Partial Public Class Principal
         ' TimerWEB runs from the start of navigation until DocumentoCompleto stops it.
         TimerWEB.Start()
 
-        ' stadoimpresion is True while a print file is being generated. In that case, oTimer is
+        ' estadoImpresion is True while a print file is being generated. In that case, oTimer is
         ' also started.
-        If Not stadoimpresion Then
+        If Not estadoImpresion Then
             Me.lblProgreso.Text = "Conectando, espere.."
             lblProgreso.Visible = True
         Else

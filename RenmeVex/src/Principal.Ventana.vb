@@ -11,7 +11,6 @@ Imports SignLib
 Imports System.Threading.Thread
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
-Imports Anoto.Live.InkFramework
 Imports Anoto.Live.InkConverter
 Imports System.Net.Security
 Imports XCrypt
@@ -29,13 +28,13 @@ Partial Public Class Principal
     Private Sub navegado(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserNavigatedEventArgs) Handles WebBrowser1.Navigated
         ' The first completed navigation reveals the browser. Later ones mean the portal is
         ' sending a file.
-        If Not (stadoimpresion) Then
+        If Not (estadoImpresion) Then
             lblProgreso.Text = ""
             lblProgreso.Visible = False
             WebBrowser1.Visible = True
             ' DoEvents lets the label and browser repaint before the flag changes.
             Application.DoEvents()
-            stadoimpresion = True
+            estadoImpresion = True
         Else
             mostrarTextoWEB("Recibiendo fichero..")
         End If
@@ -193,10 +192,10 @@ Partial Public Class Principal
     End Sub
 
     ''' <summary>
-    ''' This uses the same algorithm and key as DesEncriptar3 and must stay in step with it and with
+    ''' This uses the same algorithm and key as Desencriptar and must stay in step with it and with
     ''' the pages that read the usuario parameter.
     ''' </summary>
-    Public Function Encriptar3(ByVal strTexto As String) As String
+    Public Function Encriptar(ByVal strTexto As String) As String
 
         Dim objxCrypt As New XCrypt.XCryptEngine
         objxCrypt.InitializeEngine(XCrypt.XCryptEngine.AlgorithmType.AES256)
@@ -205,7 +204,7 @@ Partial Public Class Principal
 
     End Function
 
-    Public Function DesEncriptar3(ByVal strCripto As String) As String
+    Public Function Desencriptar(ByVal strCripto As String) As String
         Dim objxCrypt As New XCrypt.XCryptEngine
         objxCrypt.InitializeEngine(XCrypt.XCryptEngine.AlgorithmType.AES256)
         objxCrypt.Key = "<CLAVE_CIFRADO>"
@@ -265,7 +264,7 @@ Partial Public Class Principal
                 Dim datoPass As String = Me.txtUsuarioCert.Text & ";" & Me.txtPasswordCert.Text
                 ' The credentials travel as "user;password", encrypted and then Base64-encoded, in
                 ' the body of a POST rather than in the address.
-                bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar3(datoPass))
+                bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar(datoPass))
                 WebBrowserCert.Navigate(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/firmadigital.aspx?cert=" & Convert.ToBase64String(bytesCert) & "&idpuesto=" & My.Settings.IDPuesto, "", Encoding.ASCII.GetBytes("usuario=" & Uri.EscapeDataString(Convert.ToBase64String(bytesPass))), "Content-Type: application/x-www-form-urlencoded")
                 WebBrowserCert.Update()
                 Exit Sub
@@ -369,7 +368,7 @@ Partial Public Class Principal
         If txtURLImpresion.Text.StartsWith("http") Then
             Dim bytesPass As Byte()
             Dim datoPass As String = Me.txtUsuarioFirmaWacom.Text & ";" & Me.txtPasswordFirmaWacom.Text
-            bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar3(datoPass))
+            bytesPass = ASCIIEncoding.UTF8.GetBytes(Encriptar(datoPass))
             WebBrowserFirmaWacom.Navigate(My.Settings.URLImpresion.Substring(0, My.Settings.URLImpresion.LastIndexOf("/")) & "/FirmaWacom.aspx?idpuesto=" & My.Settings.IDPuesto, "", Encoding.ASCII.GetBytes("usuario=" & Uri.EscapeDataString(Convert.ToBase64String(bytesPass))), "Content-Type: application/x-www-form-urlencoded")
             WebBrowserFirmaWacom.Update()
         Else

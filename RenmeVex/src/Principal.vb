@@ -8,7 +8,6 @@ Imports System.Drawing.Imaging
 Imports System.Threading
 Imports System.Runtime.InteropServices
 Imports System.ComponentModel
-Imports Anoto.Live.InkFramework
 Imports Anoto.Live.InkConverter
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -95,22 +94,21 @@ Partial Public Class Principal
     Shared ReadOnly Bloqueo As New Object
     ReadOnly BloqueoSplitter As New Object
     ReadOnly BloqueoPDF As New Object
-    ReadOnly STF2conversion As New Object
+    ReadOnly BloqueoSTF2 As New Object
     ReadOnly DocumentoCompletoCertificado As New Object
     ReadOnly DocumentoCompletodeFirmaWacom As New Object
-    Dim bColor As Boolean = False
-    Dim oArray As New ArrayList
+    Dim iconoVerde As Boolean = False
     Dim cierre As Boolean = False
     Dim dt As New DataTable
-    Dim stadoimpresion As Boolean = False
+    Dim estadoImpresion As Boolean = False
     Dim cargandoConfiguracion As Boolean = True
     Dim contadorWEB As Integer = 0
     Dim contadorWEBCert As Integer = 0
     Dim contadorWEBFirmaWacom As Integer = 0
     Dim PathAplicacion As String = ""
-    Dim iteracion_foto As String = String.Empty
+    Dim urlInteraccionFoto As String = String.Empty
     Dim elementoAfectado As String = String.Empty
-    Dim auxWacomURL As String
+    Dim urlEnviarWacom As String
     ''' <summary>
     ''' This is built in code rather than in the designer container, so Dispose does not reach
     ''' it through components.
