@@ -29,7 +29,7 @@ Partial Public Class Principal
             Dim drFila As DataRow
             Dim aLinEnvio As DataRow
             Dim iReintentos As Integer = 0
-            Dim ipos As Integer = 0
+            Dim iNuevoReintento As Integer = 0
             ' A retry reuses the history row whose Fichero matches. If several rows match, the
             ' last one wins.
             If Reintento Then
@@ -85,9 +85,9 @@ Partial Public Class Principal
                     ' the two characters after the first "(".
                     If fiNombre.Name.IndexOf("(") > -1 And fiNombre.Name.IndexOf(")") > -1 Then
                         iReintentos = CType(fiNombre.Name.Substring(fiNombre.Name.IndexOf("(") + 1, 2), Integer)
-                        ipos = iReintentos + 1
-                        File.Move(nombre, nombre.Replace("(" & iReintentos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension, "(" & ipos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension))
-                        nombre = nombre.Replace("(" & iReintentos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension, "(" & ipos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension)
+                        iNuevoReintento = iReintentos + 1
+                        File.Move(nombre, nombre.Replace("(" & iReintentos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension, "(" & iNuevoReintento.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension))
+                        nombre = nombre.Replace("(" & iReintentos.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension, "(" & iNuevoReintento.ToString.PadLeft(2, "0") & ")" & fiNombre.Extension)
                         fiNombre = New FileInfo(nombre)
                     Else
                         File.Move(nombre, nombre.Replace(fiNombre.Extension, "(00)" & fiNombre.Extension))
@@ -96,11 +96,11 @@ Partial Public Class Principal
                     End If
 
                     ' The stored count is the new counter, so the first failure records 0. If
-                    ' parsing or the rename throws, ipos keeps whatever value it reached and
+                    ' parsing or the rename throws, iNuevoReintento keeps whatever value it reached and
                     ' nombre keeps the old path.
-                    drFila("Reintentos") = ipos
+                    drFila("Reintentos") = iNuevoReintento
                 Catch
-                    drFila("Reintentos") = ipos
+                    drFila("Reintentos") = iNuevoReintento
                 End Try
 
                 respuesta = "Envío pendiente"

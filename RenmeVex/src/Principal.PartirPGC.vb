@@ -74,15 +74,15 @@ Partial Public Class Principal
                     'Tengo que pasarle el nombre  del libroActual sin sufijos
 
                     If LibroActual <> txtIgnorar.Text Then
-                        Dim menosSalto() As String
+                        Dim partesLibro() As String
                         ' The string ".stf2" is converted to its first character, so this splits
                         ' on every dot, not on the suffix. For "A.B.C.D.stf2", nombreBook becomes
                         ' "A.B.C". A name with fewer than three dots raises an exception, which
                         ' the outer handler logs, and the file stays where it is.
-                        menosSalto = LibroActual.Split(".stf2")
+                        partesLibro = LibroActual.Split(".stf2")
                         Dim nombreBook As String
 
-                        nombreBook = menosSalto(0) & "." & LibroActual.Split(".")(1) & "." & LibroActual.Split(".")(2)
+                        nombreBook = partesLibro(0) & "." & LibroActual.Split(".")(1) & "." & LibroActual.Split(".")(2)
 
                         ' The book counts as copied when bookscopiado holds it whole, not as a part
                         ' of a longer address.
@@ -197,24 +197,24 @@ Partial Public Class Principal
             EscribirLogFicheros(FileName, "PGC LEIDO")
 
             'Insertamos la streamcypher key
-            Dim lObj As Object()
-            lObj = Splitter.Insert(PGCReadFile)
-            EscribirLogFicheros(FileName, "PGC DATOS INSERTADOS, LICENCIAS " & CStr(lObj.Length - 1))
+            Dim lLicencias As Object()
+            lLicencias = Splitter.Insert(PGCReadFile)
+            EscribirLogFicheros(FileName, "PGC DATOS INSERTADOS, LICENCIAS " & CStr(lLicencias.Length - 1))
 
 
             Dim Comienzo As Integer = 0
             ' If the first entry ends in "0", licences are numbered from 0. Otherwise extraction
             ' starts at 1.
-            If lObj(0).ToString.EndsWith("0") Then
+            If lLicencias(0).ToString.EndsWith("0") Then
                 Comienzo = 0
             Else
                 Comienzo = 1
             End If
 
             Dim iLicencia As Integer = 0
-            For I As Integer = 0 To lObj.Length - 1
+            For I As Integer = 0 To lLicencias.Length - 1
                 Dim linea As String = ""
-                linea = lObj(I).ToString
+                linea = lLicencias(I).ToString
                 ' Each entry must hold "#" followed by an integer. iLicencia ends as the highest
                 ' licence number, so with "#1" and "#3" the loop below extracts licences 1, 2 and
                 ' 3.

@@ -387,9 +387,8 @@ Partial Public Class Principal
         Dim direcImprimir As String = System.Windows.Forms.Application.StartupPath & "\"
 
         Dim comandoImprimir As String = String.Empty
-        Dim impresoras As String = String.Empty
+        Dim impresora As String = String.Empty
         Dim textoImprimir As String
-        Dim WC As New Net.WebClient()
 
 
         Dim proceso As New Diagnostics.Process()
@@ -408,7 +407,7 @@ Partial Public Class Principal
         End If
         EscribirLogFicheros("Imprimir", proceso.StartInfo.FileName)
         EscribirLogFicheros("Imprimir", proceso.StartInfo.WorkingDirectory)
-        ' With no printer configured, the user picks one. Cancelling leaves impresoras empty, and
+        ' With no printer configured, the user picks one. Cancelling leaves impresora empty, and
         ' nothing is printed.
         If String.Compare(My.Settings.Impresora, String.Empty) = 0 Then
             Dim imprimirdialogo As New PrintDialog
@@ -419,13 +418,13 @@ Partial Public Class Principal
 
 
             If imprimirdialogo.ShowDialog = Windows.Forms.DialogResult.OK Then
-                impresoras = imprimirdialogo.PrinterSettings.PrinterName
+                impresora = imprimirdialogo.PrinterSettings.PrinterName
             End If
         Else
-            impresoras = My.Settings.Impresora
+            impresora = My.Settings.Impresora
         End If
 
-        If String.Compare(impresoras, String.Empty) <> 0 Then
+        If String.Compare(impresora, String.Empty) <> 0 Then
             If Me.RadioWinPr2.Checked Then
 
 
@@ -434,13 +433,13 @@ Partial Public Class Principal
                 textoImprimir = "-sDEVICE=mswinpr2 -sOutputICCProfile=default_cmyk.icc -dBitsPerPixel=" & Me.cmbBPP.SelectedItem.ToString
                 ' The "%printer%" prefix sends Ghostscript output to the named Windows printer.
                 ' -dBATCH and -dNOPAUSE make it exit without prompting, so WaitForExit returns.
-                comandoImprimir = textoImprimir & " -sOutputFile=""%printer%" & impresoras & """  -dNOPAUSE -dNoCancel -dBATCH -dSAFER -q """ & ficheroSalida & """ "
+                comandoImprimir = textoImprimir & " -sOutputFile=""%printer%" & impresora & """  -dNOPAUSE -dNoCancel -dBATCH -dSAFER -q """ & ficheroSalida & """ "
 
             End If
             If Me.RadioPs2Write.Checked Then
                 textoImprimir = "-sDEVICE=ps2write -sOutputICCProfile=default_cmyk.icc -dBitsPerPixel=" & Me.cmbBPP.SelectedItem.ToString
 
-                comandoImprimir = textoImprimir & " -sOutputFile=""%printer%" & impresoras & """  -dNOPAUSE -dNoCancel -dBATCH -dSAFER -dNORANGEPAGESIZE -q """ & ficheroSalida & """ "
+                comandoImprimir = textoImprimir & " -sOutputFile=""%printer%" & impresora & """  -dNOPAUSE -dNoCancel -dBATCH -dSAFER -dNORANGEPAGESIZE -q """ & ficheroSalida & """ "
             End If
 
             ' The checks run in sequence. If more than one option applies, the last assignment to
@@ -448,7 +447,7 @@ Partial Public Class Principal
             If Me.RadioDirecto.Checked Then
                 ' GSView reuses the working directory chosen above for Ghostscript.
                 proceso.StartInfo.FileName = direcImprimir & "gswin32c\gsview32.exe"
-                comandoImprimir = """" & ficheroSalida & """ -s" & impresoras
+                comandoImprimir = """" & ficheroSalida & """ -s" & impresora
             End If
 
 
@@ -463,7 +462,7 @@ Partial Public Class Principal
                     proceso.StartInfo.WorkingDirectory = Me.txtRutaAdobe.Text.Substring(0, Me.txtRutaAdobe.Text.LastIndexOf("\") + 1)
                     EscribirLogFicheros("Imprimir", proceso.StartInfo.FileName)
                     EscribirLogFicheros("Imprimir", proceso.StartInfo.WorkingDirectory)
-                    comandoImprimir = " /t """ & ficheroSalida & """ " & impresoras
+                    comandoImprimir = " /t """ & ficheroSalida & """ " & impresora
                 End If
 
 

@@ -142,7 +142,6 @@ Partial Public Class Principal
         FD.ShowDialog()
         If Not (String.Compare(FD.FileName, String.Empty) = 0) Then
 
-            Dim fichero As New FileInfo(FD.FileName)
             Try
                 ' An executable path here makes the "http" checks on this box fail.
                 Me.txtURLImpresion.Text = FD.FileName.ToLower
@@ -158,7 +157,6 @@ Partial Public Class Principal
     ''' logged, so callers can only check whether the output file exists.
     ''' </summary>
     Sub WordToPdf(ficheroWord As String, ficheroSalida As String)
-        Dim filename As String = ficheroWord
 
 
         Dim doc As Word.Document
@@ -170,7 +168,7 @@ Partial Public Class Principal
             app = CreateObject("Word.Application")
 
 
-            doc = app.Documents.Open(filename)
+            doc = app.Documents.Open(ficheroWord)
             doc.PageSetup.PaperSize = Word.WdPaperSize.wdPaperA4
             doc.ExportAsFixedFormat(ficheroSalida, Word.WdExportFormat.wdExportFormatPDF)
 
@@ -383,7 +381,6 @@ Partial Public Class Principal
         FD.ShowDialog()
         If Not (String.Compare(FD.FileName, String.Empty) = 0) Then
 
-            Dim fichero As New FileInfo(FD.FileName)
             Try
                 Me.txtRutaAdobe.Text = FD.FileName
             Catch ex As Exception
@@ -424,8 +421,6 @@ Partial Public Class Principal
 
                 If Not (String.Compare(FD.FileName, String.Empty) = 0) Then
 
-
-                    Dim fichero As New FileInfo(FD.FileName)
 
                     Try
 
