@@ -90,9 +90,8 @@ Partial Public Class Principal
     ''' FSWSplit ve llegar.
     ''' </summary>
     Private Sub LanzarPgcsRecibidos()
-        Dim carpeta As String = My.Settings.RutaEscucha.Replace("\", Path.DirectorySeparatorChar)
-        For Each fichero As String In Directory.GetFiles(carpeta, "*.pgc")
-            FSWSplit_Created(FSWSplit, New FileSystemEventArgs(WatcherChangeTypes.Created, carpeta, Path.GetFileName(fichero)))
+        For Each fichero As String In Directory.GetFiles(FSWSplit.Path, "*.pgc")
+            FSWSplit_Created(FSWSplit, New FileSystemEventArgs(WatcherChangeTypes.Created, FSWSplit.Path, Path.GetFileName(fichero)))
         Next
     End Sub
 
